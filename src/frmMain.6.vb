@@ -80,7 +80,7 @@ Partial Friend Class frmMain
         m = Month(Today)
 
         y = Year(Today)
-        d = Day(Today)
+        d = DateAndTime.Day(Today)
         h = Hour(Now)
         n = Minute(Now)
 

@@ -18,6 +18,7 @@ Partial Friend Class frmMain
     '
     ' PUBLIC STUFF
     ' ------------
+    Private Fileversion As Double
 
 #End Region
 #Region "Load Form"
@@ -54,7 +55,9 @@ Partial Friend Class frmMain
         intSelectedLanguageIndex = -1
         'get the file path used to start the program
         VB.ChDir(My.Application.Info.DirectoryPath)
-        VB.ChDrive(My.Application.Info.DirectoryPath)
+        ' The drive is the path's root less its separator, "C:" for example, and none where paths
+        ' have no drive letter.
+        VB.ChDrive(IO.Path.GetPathRoot(My.Application.Info.DirectoryPath).TrimEnd("/"c, "\"c))
 
         Fileversion = 1.0#
         backupstrFWversion = ""
