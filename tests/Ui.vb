@@ -109,6 +109,18 @@ Friend Module Ui
     End Function
 
     ''' <summary>
+    ''' The number of the message, in Errorhandler's numbering, that a message box showed.
+    ''' </summary>
+    Friend Function ErrorNumber(text As String) As Integer
+        Dim starts As New Dictionary(Of Integer, String) From {
+            {3, "INI File is corrupted!"}, {9, "Actual Value is not a number!"},
+            {21, "USB Connection not valid"}, {47, "Number of Measurements per Point"},
+            {51, "Setting of Instrument completed"}, {53, "No Data Available to export"},
+            {55, "For Japanese Unit Setting"}}
+        Return starts.Single(Function(start) text.StartsWith(start.Value)).Key
+    End Function
+
+    ''' <summary>
     ''' Runs action and returns what it wrote to standard output, where Excel shows a workbook.
     ''' </summary>
     Friend Function Shown(action As Action) As String
