@@ -82,9 +82,9 @@ Partial Friend Class frmMain
             If lastEighth >= 16.0 Then
                 lastEighth = lastEighth - 16
                 inches = inches + 1
-                If inches > 12 Then
+                If inches >= 12 Then
                     inches = inches - 12
-                    If feet > 0 Then
+                    If Input_Val >= 0 Then
                         feet = feet + 1
                     Else
                         feet = feet - 1

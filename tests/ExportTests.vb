@@ -1,0 +1,148 @@
+Imports Data_Loader
+
+Public Class ExportTests
+    Implements IDisposable
+
+    Private form As frmMain
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Ui.Close(form)
+        Ui.Unplug()
+    End Sub
+
+    ''' <summary>
+    ''' Two sections of records, heights in millimetres: a backsight and a foresight, then a cut/fill
+    ''' reference and two cut/fill readings against the design elevation 100.200 m.
+    ''' </summary>
+    Private Const Records As String =
+        "ArrayNo" & vbTab & "PointNo" & vbTab & "Height" & vbTab & "Distance" & vbTab & "StaffType" & vbTab & "ReferNo" & vbTab & "Meas-Type" & vbTab & "IsReferNo" & vbTab & "Twin Height" & vbTab & "Twin Disdance" & vbTab & "D.Elv" & vbCrLf &
+        "000001" & vbTab & "000001" & vbTab & "1500.0" & vbTab & "20000.0" & vbTab & "2" & vbTab & "0" & vbTab & "41" & vbTab & "1" & vbTab & "100500.0" & vbTab & "0.0" & vbTab & "0.0" & vbCrLf &
+        "000001" & vbTab & "000002" & vbTab & "1200.0" & vbTab & "21000.0" & vbTab & "1" & vbTab & "0" & vbTab & "42" & vbTab & "1" & vbTab & "100800.0" & vbTab & "0.0" & vbTab & "0.0" & vbCrLf &
+        "000002" & vbTab & "000003" & vbTab & "1000.0" & vbTab & "15000.0" & vbTab & "2" & vbTab & "1" & vbTab & "101" & vbTab & "1" & vbTab & "100500.0" & vbTab & "100200.0" & vbTab & "0.0" & vbCrLf &
+        "000002" & vbTab & "000004" & vbTab & "1100.0" & vbTab & "16000.0" & vbTab & "2" & vbTab & "1" & vbTab & "103" & vbTab & "0" & vbTab & "100400.0" & vbTab & "100200.0" & vbTab & "0.0" & vbCrLf &
+        "000002" & vbTab & "000005" & vbTab & "900.0" & vbTab & "16500.0" & vbTab & "0" & vbTab & "1" & vbTab & "103" & vbTab & "0" & vbTab & "100100.0" & vbTab & "100200.0" & vbTab & "0.0" & vbCrLf
+
+    Private Function Connected(unit As Integer) As String
+        Dim device As String = Ui.PlugIn("Unit=" & unit)
+        File.WriteAllText(Path.Combine(device, "E_RECORD.TXT"), Records)
+        Ui.Start(form)
+        Ui.Connect(form)
+        Return device
+    End Function
+
+    Private Shared Function Lines(text As String) As String()
+        Return text.Replace(vbCr, "").Split(ChrW(10))
+    End Function
+
+    Private Shared Function Row(ParamArray cells As String()) As String
+        Return String.Join(vbTab, cells)
+    End Function
+
+    <Fact>
+    Public Sub ExcelDataListingReportsTheRecordsInFeet()
+        Connected(1)
+        Dim messages As List(Of String) = Nothing
+
+        Dim shown As String() = Lines(Ui.Shown(Sub() messages = Ui.Run(Sub() form.cmdDataTransfer.PerformClick())))
+
+        Assert.Empty(messages)
+        Assert.StartsWith("Sprinter: Excel Data Report, ", shown(0))
+        Assert.StartsWith("Data-Report ", shown(1))
+        Dim units As String = Row("", "", " [int. ft]", " [int. ft]", "", "", "", "", " [int. ft]", " [int. ft]", " [int. ft]", " [int. ft]", " [int. ft]")
+        Assert.Equal(4, shown.Count(Function(line) line = units))
+        Assert.Equal(3, shown.Count(Function(line) line = Row("ArrayNo", "PtNo", "Height", "Distance", "StaffType", "ReferNo", "Meas-Type", "IsReferNo", "Elevation", "D.Elv", "Cut", "Fill", "Delta Height dH")))
+        Assert.Equal({"BF", "CF-Ref", "CF"}, shown.Where(Function(line) line.StartsWith("BF") Or line.StartsWith("CF")))
+        Assert.Contains(Row("000001", "000001", "4.921", "65.62", "Upright", "0", "B", "1", "329.724", "", "", "", ""), shown)
+        Assert.Contains(Row("000001", "000002", "3.937", "68.90", "Inverted", "0", "F", "1", "330.709", "", "", "", "0.984"), shown)
+        Assert.Contains(Row("000002", "000003", "3.281", "49.21", "Upright", "1", "CF-Ref", "1", "329.724", "", "", "", ""), shown)
+        Assert.Contains(Row("000002", "000004", "3.609", "52.49", "Upright", "1", "CF", "0", "329.396", "328.740", "0.656", "", ""), shown)
+        Assert.Contains(Row("000002", "000005", "2.953", "54.13", "Auto", "1", "CF", "0", "328.412", "328.740", "", "0.328", ""), shown)
+        Assert.EndsWith("Exporting Data to Excel", form.rtbDataExport.Text.TrimEnd())
+    End Sub
+
+    <Fact>
+    Public Sub ExcelFieldBookReportsTheRecordsInUsFeet()
+        Connected(2)
+        Dim messages As List(Of String) = Nothing
+
+        Dim shown As String() = Lines(Ui.Shown(Sub() messages = Ui.Run(Sub() form.Command1.PerformClick())))
+
+        Assert.Empty(messages)
+        Assert.StartsWith("Sprinter: Excel Field Book Report, ", shown(0))
+        Assert.Contains(Row("Units: ", " [us. ft]"), shown)
+        Assert.Contains(Row("PtID", "BS_HEIGHT", "IS_HEIGHT", "FS_HEIGHT", "dH", "MEAN_dH", "Elevation", "BS_DIST", "IS_DIST", "FS_DIST", "MEAS TYPE"), shown)
+        Assert.Contains(Row("000001", "4.921", "", "", "", "", "329.724", "65.62", "", "", "Upright"), shown)
+        Assert.Contains(Row("000002", "", "", "3.937", "0.984", "", "330.708", "", "", "68.90", "Inverted"), shown)
+        Assert.Equal(2, shown.Count(Function(line) line = Row("PtID", "HEIGHT", "DISTANCE", "CUT", "FILL", "D.ELV", "ELEVATION", "MEAS TYPE")))
+        Assert.Contains(Row("000003", "3.281", "49.21", "", "", "", "329.724", "Upright"), shown)
+        Assert.Contains(Row("000004", "3.609", "52.49", "0.656", "", "328.740", "329.396", "Upright"), shown)
+        Assert.Contains(Row("000005", "2.953", "54.13", "", "0.328", "328.740", "328.411", "Auto"), shown)
+    End Sub
+
+    <Fact>
+    Public Sub AsciiDataListingWritesTheRecordsInMetres()
+        Connected(0)
+        Dim report As String = Nothing
+
+        Dim messages As List(Of String) = Ui.Run(Sub() form.cmdAsciiExport.PerformClick(),
+                                                 Sub(dialog)
+                                                     report = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".txt")
+                                                     form.cmDialog1Save.FileName = report
+                                                     dialog.DialogResult = DialogResult.OK
+                                                 End Sub)
+
+        Assert.Empty(messages)
+        Dim written As String() = Lines(File.ReadAllText(report, Text.Encoding.Unicode))
+        Assert.StartsWith("Sprinter: Ascii Data Report, ", written(0))
+        Assert.Equal({"BF", "CF-Ref", "CF"}, written.Where(Function(line) line.StartsWith("BF") Or line.StartsWith("CF")))
+        Assert.Equal(3, written.Count(Function(line) line = Row("", "", " [m]", " [m]", "", "", "", "", " [m]", " [m]", " [m]", " [m]", " [m]")))
+        Assert.Contains(Row("000001", "000002", "1.2000", "21.000", "Inverted", "0", "F", "1", "100.8000", "0.0000", "0.0000", "0.0000", "0.3000", ""), written)
+        Assert.Contains(Row("000002", "000004", "1.1000", "16.000", "Upright", "1", "CF", "0", "100.4000", "100.2000", "0.2000", "0.0000", "0.0000", ""), written)
+        Assert.Contains(Row("000002", "000005", "0.9000", "16.500", "Auto", "1", "CF", "0", "100.1000", "100.2000", "0.0000", "0.1000", "0.0000", ""), written)
+        Assert.EndsWith("Export to Ascii File completed", form.rtbDataExport.Text.TrimEnd())
+    End Sub
+
+    <Fact>
+    Public Sub ExportsOfAnInstrumentWithoutRecordsAreCancelled()
+        File.Delete(Path.Combine(Connected(0), "E_RECORD.TXT"))
+        Dim exports As Button() = {form.cmdDataTransfer, form.Command1, form.cmdAsciiExport}
+
+        For Each export As Button In exports
+            Dim messages As List(Of String) = Ui.Run(Sub() export.PerformClick(), Sub(dialog) dialog.DialogResult = DialogResult.OK)
+
+            Assert.Equal({53}, messages.Select(AddressOf Ui.ErrorNumber))
+            Assert.EndsWith("Data export cancelled", form.rtbDataExport.Text.TrimEnd())
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ExportsNeedAConnection()
+        Ui.PlugIn()
+        Ui.Start(form)
+        Dim exports As Button() = {form.cmdDataTransfer, form.Command1, form.cmdAsciiExport}
+
+        For Each export As Button In exports
+            Assert.Equal({21}, Ui.Run(Sub() export.PerformClick()).Select(AddressOf Ui.ErrorNumber))
+        Next
+    End Sub
+
+    Private Function UnitConversion(millimetres As Double, unit As Integer) As String
+        Dim convert As Reflection.MethodInfo = GetType(frmMain).GetMethod("UnitConversion", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Return CStr(convert.Invoke(form, New Object() {millimetres, unit}))
+    End Function
+
+    <Fact>
+    Public Sub UnitConversionGivesEachUnit()
+        Ui.Start(form)
+
+        Assert.Equal("1.523400", UnitConversion(1523.4, 0))
+        Assert.Equal("328.084", UnitConversion(100000, 1))
+        Assert.Equal("328.083", UnitConversion(100000, 2))
+        Assert.Equal("3*03*06", UnitConversion(1000, 3))
+        Assert.Equal("-3*03*06", UnitConversion(-1000, 3))
+        ' 3 ft 3.996 in: 15.94 sixteenths round to 16 and carry into the inch.
+        Assert.Equal("3*04*00", UnitConversion(1015.9, 3))
+        ' 11.998 in: the carried inch makes a whole foot.
+        Assert.Equal("1*00*00", UnitConversion(304.76, 3))
+    End Sub
+End Class
