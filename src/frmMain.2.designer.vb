@@ -42,6 +42,8 @@ Partial Class frmMain
         Me.cmDialog1Save = New System.Windows.Forms.SaveFileDialog()
         Me.cmDialog1Print = New System.Windows.Forms.PrintDialog()
         Me.cmdNextInstrument = New System.Windows.Forms.Button()
+        Me.cmdManualRecovery = New System.Windows.Forms.Button()
+        Me.cmdReleaseInstrument = New System.Windows.Forms.Button()
         Me.fraInstrumentID = New System.Windows.Forms.GroupBox()
         Me.FontView = New System.Windows.Forms.TreeView()
         Me.LayoutView = New System.Windows.Forms.TreeView()
@@ -485,6 +487,34 @@ Partial Class frmMain
         Me.cmdNextInstrument.Text = "Next Instrument"
         Me.cmdNextInstrument.UseVisualStyleBackColor = False
         '
+        'cmdManualRecovery
+        '
+        Me.cmdManualRecovery.BackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
+        Me.cmdManualRecovery.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdManualRecovery.Font = New System.Drawing.Font("Arial", 8!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdManualRecovery.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdManualRecovery.Location = New System.Drawing.Point(328, 542)
+        Me.cmdManualRecovery.Name = "cmdManualRecovery"
+        Me.cmdManualRecovery.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdManualRecovery.Size = New System.Drawing.Size(153, 33)
+        Me.cmdManualRecovery.TabIndex = 21
+        Me.cmdManualRecovery.Text = "Manual Recovery"
+        Me.cmdManualRecovery.UseVisualStyleBackColor = False
+        '
+        'cmdReleaseInstrument
+        '
+        Me.cmdReleaseInstrument.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
+        Me.cmdReleaseInstrument.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdReleaseInstrument.Font = New System.Drawing.Font("Arial", 8!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdReleaseInstrument.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdReleaseInstrument.Location = New System.Drawing.Point(496, 542)
+        Me.cmdReleaseInstrument.Name = "cmdReleaseInstrument"
+        Me.cmdReleaseInstrument.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdReleaseInstrument.Size = New System.Drawing.Size(153, 33)
+        Me.cmdReleaseInstrument.TabIndex = 22
+        Me.cmdReleaseInstrument.Text = "Release Instrument"
+        Me.cmdReleaseInstrument.UseVisualStyleBackColor = False
+        '
         'fraInstrumentID
         '
         Me.fraInstrumentID.BackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
@@ -702,6 +732,8 @@ Partial Class frmMain
         Me.Controls.Add(Me.fraDataExport)
         Me.Controls.Add(Me.cmdUSBConnect)
         Me.Controls.Add(Me.cmdNextInstrument)
+        Me.Controls.Add(Me.cmdManualRecovery)
+        Me.Controls.Add(Me.cmdReleaseInstrument)
         Me.Controls.Add(Me.fraInstrumentID)
         Me.Controls.Add(Me.Image2)
         Me.Cursor = System.Windows.Forms.Cursors.Default

@@ -345,6 +345,14 @@ ErrorHandler:
 
 #Region "menu"
 
+    Private Sub cmdManualRecovery_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdManualRecovery.Click
+        mnuManualRecovery_Click(0)
+    End Sub
+
+    Private Sub cmdReleaseInstrument_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReleaseInstrument.Click
+        mnuReleaseInstrument_Click(0)
+    End Sub
+
     Private Sub mnuManualRecovery_Click(ByRef Index As Short)
         If USBConnect = 0 Then
             Call ModGeneral.Errorhandler(21, "")

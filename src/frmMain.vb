@@ -40,6 +40,8 @@ Partial Friend Class frmMain
 	Public cmDialog1Save As System.Windows.Forms.SaveFileDialog
 	Public cmDialog1Print As System.Windows.Forms.PrintDialog
 	Public WithEvents cmdNextInstrument As System.Windows.Forms.Button
+	Public WithEvents cmdManualRecovery As System.Windows.Forms.Button
+	Public WithEvents cmdReleaseInstrument As System.Windows.Forms.Button
 	Public WithEvents FontView As System.Windows.Forms.TreeView
 	Public WithEvents LayoutView As System.Windows.Forms.TreeView
 	Public WithEvents txtFirmwareVer As System.Windows.Forms.TextBox
