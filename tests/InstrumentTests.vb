@@ -34,12 +34,12 @@ Public Class InstrumentTests
         Assert.Equal("Layout Standard", form.LayoutView.Nodes(0).Text)
         Assert.Equal("File Type: LAYOUT", form.LayoutView.Nodes(0).Nodes(1).Text)
         Assert.True(form.fraDataExport.Visible)
-        Assert.Equal("Sprinter Data Loader R1.39", form.Text)
+        Assert.Equal("Sprinter Data Loader R1.49", form.Text)
     End Sub
 
     <Fact>
     Public Sub ConnectWithNoInstrumentFails()
-        Ui.Start(form)
+        Ui.Start(form, translations:=False)
 
         Dim messages As List(Of String) = Ui.Connect(form)
 

@@ -47,17 +47,25 @@ Friend Module Ui
 
     ''' <summary>
     ''' Opens the main window as the program does, through its default instance, with
-    ''' settings.ini holding settings. Returns the texts of the message boxes the start showed.
+    ''' settings.ini holding settings, and without its workbook of translations if translations
+    ''' is False. Returns the texts of the message boxes the start showed.
     ''' </summary>
-    Friend Function Start(ByRef form As frmMain, Optional settings As String = "") As List(Of String)
+    Friend Function Start(ByRef form As frmMain, Optional settings As String = "", Optional translations As Boolean = True) As List(Of String)
         File.WriteAllText(Path.Combine(ProgramFolder, "settings.ini"), settings)
+        ' As in a new process, the language selector is not yet filled.
+        ModGeneral.intFirstBoot = 0
+        Dim workbook As String = Path.Combine(ProgramFolder, "Translation_Dataloader.xls")
+        If Not translations Then File.Move(workbook, workbook & ".aside")
         Dim opened As frmMain = Nothing
-        Dim texts As List(Of String) = Run(Sub()
-                                               opened = Data_Loader.My.MyProject.Forms.frmMain
-                                               opened.Show()
-                                           End Sub)
-        form = opened
-        Return texts
+        Try
+            Return Run(Sub()
+                           opened = Data_Loader.My.MyProject.Forms.frmMain
+                           opened.Show()
+                       End Sub)
+        Finally
+            form = opened
+            If Not translations Then File.Move(workbook & ".aside", workbook)
+        End Try
     End Function
 
     ''' <summary>
