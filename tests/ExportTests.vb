@@ -1,14 +1,7 @@
 Imports Data_Loader
 
 Public Class ExportTests
-    Implements IDisposable
-
-    Private form As frmMain
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Ui.Close(form)
-        Ui.Unplug()
-    End Sub
+    Inherits WindowTest
 
     ''' <summary>
     ''' Two sections of records, heights in millimetres: a backsight and a foresight, then a cut/fill

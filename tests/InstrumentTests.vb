@@ -1,14 +1,7 @@
 Imports Data_Loader
 
 Public Class InstrumentTests
-    Implements IDisposable
-
-    Private form As frmMain
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Ui.Close(form)
-        Ui.Unplug()
-    End Sub
+    Inherits WindowTest
 
     <Fact>
     Public Sub ConnectShowsTheInstrument()

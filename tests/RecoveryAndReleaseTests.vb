@@ -1,14 +1,14 @@
 Imports Data_Loader
 
 Public Class RecoveryAndReleaseTests
-    Implements IDisposable
+    Inherits WindowTest
 
-    Private form As frmMain
     Private ReadOnly backup As String = Path.Combine(Ui.ProgramFolder, "12345678")
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Ui.Close(form)
-        Ui.Unplug()
+    Public Overrides Sub Dispose()
+        MyBase.Dispose()
+        Data_Loader.My.MyProject.Forms.frmManualRecovery = Nothing
+        Data_Loader.My.MyProject.Forms.frmCodeKey = Nothing
         If Directory.Exists(backup) Then Directory.Delete(backup, True)
     End Sub
 

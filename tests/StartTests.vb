@@ -1,13 +1,7 @@
 Imports Data_Loader
 
 Public Class StartTests
-    Implements IDisposable
-
-    Private form As frmMain
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Ui.Close(form)
-    End Sub
+    Inherits WindowTest
 
     <Fact>
     Public Sub MainWindowOpensWithNoMessageBox()
