@@ -359,6 +359,7 @@ ErrorHandler:
             Exit Sub
         End If
         frmManualRecovery.ShowDialog()
+        frmManualRecovery.Dispose()
     End Sub
 
     Private Sub mnuReleaseInstrument_Click(ByRef Index As Short)
@@ -388,6 +389,7 @@ ErrorHandler:
                 ' the instrument has to be code unlocked by switching ON to OFF to ON   ' at power up of instrument
                 ' older firmware variants don't have the find file (+old files)  ' files have to be found with translation key
                 frmCodeKey.ShowDialog()
+                frmCodeKey.Dispose()
                 ' The compare is skipped when the code dialog leaves the key marked invalid.
                 If KeyInvalid = 1 Then Exit Sub
                 'if unlocked the user presses the translate button which leads to the release function

@@ -7,23 +7,25 @@ Public Class RecoveryAndReleaseTests
 
     Public Overrides Sub Dispose()
         MyBase.Dispose()
-        Data_Loader.My.MyProject.Forms.frmManualRecovery = Nothing
-        Data_Loader.My.MyProject.Forms.frmCodeKey = Nothing
         If Directory.Exists(backup) Then Directory.Delete(backup, True)
     End Sub
 
     ''' <summary>
     ''' Clicks Manual Recovery and, in its dialog, recovers the instrument with the serial number
-    ''' given, then closes the dialog. Returns the texts of the message boxes.
+    ''' given, then closes the dialog, and checks that the program disposed of it. Returns the
+    ''' texts of the message boxes.
     ''' </summary>
     Private Function Recover(serial As String) As List(Of String)
-        Return Ui.Run(Sub() form.cmdManualRecovery.PerformClick(),
+        Dim recovery As frmManualRecovery = Nothing
+        Dim messages As List(Of String) = Ui.Run(Sub() form.cmdManualRecovery.PerformClick(),
                       Sub(dialog)
-                          Dim recovery As frmManualRecovery = CType(dialog, frmManualRecovery)
+                          recovery = CType(dialog, frmManualRecovery)
                           recovery.txtSerialNo.Text = serial
                           recovery.cmdRecover.PerformClick()
                           recovery.cmdClose.PerformClick()
                       End Sub)
+        Assert.True(recovery.IsDisposed)
+        Return messages
     End Function
 
     <Fact>
@@ -56,18 +58,21 @@ Public Class RecoveryAndReleaseTests
 
     ''' <summary>
     ''' Clicks Release Instrument and, in the code dialog, enters each code in turn, then cancels.
-    ''' Returns the texts of the message boxes.
+    ''' Checks that the program disposed of the dialog. Returns the texts of the message boxes.
     ''' </summary>
     Private Function Release(ParamArray codes As String()) As List(Of String)
-        Return Ui.Run(Sub() form.cmdReleaseInstrument.PerformClick(),
+        Dim codeKey As frmCodeKey = Nothing
+        Dim messages As List(Of String) = Ui.Run(Sub() form.cmdReleaseInstrument.PerformClick(),
                       Sub(dialog)
-                          Dim codeKey As frmCodeKey = CType(dialog, frmCodeKey)
+                          codeKey = CType(dialog, frmCodeKey)
                           For Each code As String In codes
                               codeKey.txtKeyCode.Text = code
                               codeKey.cmd_OK.PerformClick()
                           Next
                           If codeKey.Visible Then codeKey.cmd_Cancel.PerformClick()
                       End Sub)
+        Assert.True(codeKey.IsDisposed)
+        Return messages
     End Function
 
     <Fact>
