@@ -918,20 +918,19 @@ Partial Friend Class frmMain
                                             linedata(j) = Format(Value, "####0.0000") '0.1 mm
                                         End If
                                     Else 'ft
-                                        ' Feet: unit codes 1 and 2 round to 3 decimals and code 3
-                                        ' to 2. No format pattern is used, so trailing zeros drop:
-                                        ' 1.250 is written as 1.25.
+                                        ' Feet: unit codes 1 and 2 round to 3 decimals, and code 3
+                                        ' keeps UnitConversion's feet*inches*sixteenths text. No
+                                        ' format pattern is used, so trailing zeros drop: 1.250 is
+                                        ' written as 1.25.
                                         If UnitVal < 3 Then
                                             linedata(j) = Math.Round(numValue(j), 3)
-                                        Else
-                                            linedata(j) = Math.Round(numValue(j), 2)
                                         End If
                                     End If
                                 ElseIf j = 4 Then
                                     ' Column 4 is kept one decimal coarser than the other measured
                                     ' columns. That means 3 decimals in metres, or 2 under the
                                     ' Japanese setting with any index other than 1, and 2 decimals
-                                    ' in feet.
+                                    ' in decimal feet; code 3 keeps UnitConversion's text.
                                     If UnitVal = 0 Then 'm
                                         If strDataloaderLanguage = "Japanese" Then
                                             ckDummy = cboRounding.SelectedIndex
@@ -947,7 +946,7 @@ Partial Friend Class frmMain
                                             Value = Math.Round(numValue(j), 3)
                                             linedata(j) = Format(Value, "####0.000") '1 mm
                                         End If
-                                    Else 'ft
+                                    ElseIf UnitVal < 3 Then 'ft
                                         '2 decimal places
                                         linedata(j) = Math.Round(numValue(j), 2)
                                     End If

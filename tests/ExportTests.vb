@@ -73,9 +73,11 @@ Public Class ExportTests
         Assert.Contains(Row("000005", "2.953", "54.13", "", "0.328", "328.740", "328.411", "Auto"), shown)
     End Sub
 
-    <Fact>
-    Public Sub AsciiDataListingWritesTheRecordsInMetres()
-        Connected(0)
+    ''' <summary>
+    ''' Clicks ASCII Data Listing, names a new report in the save dialog, checks that no message
+    ''' box opened and returns the lines of the report.
+    ''' </summary>
+    Private Function AsciiReport() As String()
         Dim report As String = Nothing
 
         Dim messages As List(Of String) = Ui.Run(Sub() form.cmdAsciiExport.PerformClick(),
@@ -86,7 +88,15 @@ Public Class ExportTests
                                                  End Sub)
 
         Assert.Empty(messages)
-        Dim written As String() = Lines(File.ReadAllText(report, Text.Encoding.Unicode))
+        Return Lines(File.ReadAllText(report, Text.Encoding.Unicode))
+    End Function
+
+    <Fact>
+    Public Sub AsciiDataListingWritesTheRecordsInMetres()
+        Connected(0)
+
+        Dim written As String() = AsciiReport()
+
         Assert.StartsWith("Sprinter: ASCII Data Listing: ", written(0))
         Assert.Equal(3, written.Count(Function(line) line = Row("ArrayNo", "PtNo", "Height", "Distance", "StaffType", "ReferNo", "Meas-Type", "IsReferNo", "Elevation", "D.Elv", "Cut", "Fill", "Delta Height dH")))
         Assert.Equal({"BF", "CF-Ref", "CF"}, written.Where(Function(line) line.StartsWith("BF") Or line.StartsWith("CF")))
@@ -95,6 +105,16 @@ Public Class ExportTests
         Assert.Contains(Row("000002", "000004", "1.1000", "16.000", "Upright", "1", "CF", "0", "100.4000", "100.2000", "0.2000", "0.0000", "0.0000", ""), written)
         Assert.Contains(Row("000002", "000005", "0.9000", "16.500", "Auto", "1", "CF", "0", "100.1000", "100.2000", "0.0000", "0.1000", "0.0000", ""), written)
         Assert.EndsWith("Export to Ascii File completed", form.rtbDataExport.Text.TrimEnd())
+    End Sub
+
+    <Fact>
+    Public Sub AsciiDataListingWritesFeetInchesAndSixteenths()
+        Connected(3)
+
+        Dim written As String() = AsciiReport()
+
+        Assert.Contains(Row("000001", "000002", "3*11*04", "68*10*12", "Inverted", "0", "F", "1", "330*08*08", "", "", "", "0*11*13", ""), written)
+        Assert.Contains(Row("000002", "000004", "3*07*05", "52*05*15", "Upright", "1", "CF", "0", "329*04*12", "328*08*14", "0*07*14", "", "", ""), written)
     End Sub
 
     <Fact>
