@@ -362,11 +362,12 @@ Partial Friend Class frmMain
                         ' Parsing needs en-US again, because the end of the previous record
                         ' restored the user's culture.
                         t.CurrentCulture = ci
-                        ' Cut, fill and dH are set only by some modes. Clearing them for each
-                        ' record keeps earlier values out of lines that do not compute them.
+                        ' D.Elv, cut, fill and dH are set only by some modes. Clearing them for
+                        ' each record keeps earlier values out of lines that do not compute them.
                         linedata(11) = ""
                         linedata(12) = ""
                         linedata(13) = ""
+                        numValue(10) = 0
                         numValue(11) = 0
                         numValue(12) = 0
                         numValue(13) = 0

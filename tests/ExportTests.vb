@@ -93,17 +93,22 @@ Public Class ExportTests
 
     <Fact>
     Public Sub AsciiDataListingWritesTheRecordsInMetres()
-        Connected(0)
+        ' A Ht-Delta pair after the cut/fill readings: they have no design elevation.
+        File.AppendAllText(Path.Combine(Connected(0), "E_RECORD.TXT"),
+            "000003" & vbTab & "000006" & vbTab & "1500.0" & vbTab & "20000.0" & vbTab & "2" & vbTab & "0" & vbTab & "2" & vbTab & "1" & vbTab & "0.0" & vbTab & "0.0" & vbTab & "0.0" & vbCrLf &
+            "000003" & vbTab & "000007" & vbTab & "1200.0" & vbTab & "21000.0" & vbTab & "2" & vbTab & "0" & vbTab & "3" & vbTab & "0" & vbTab & "0.0" & vbTab & "0.0" & vbTab & "0.0" & vbCrLf)
 
         Dim written As String() = AsciiReport()
 
         Assert.StartsWith("Sprinter: ASCII Data Listing: ", written(0))
-        Assert.Equal(3, written.Count(Function(line) line = Row("ArrayNo", "PtNo", "Height", "Distance", "StaffType", "ReferNo", "Meas-Type", "IsReferNo", "Elevation", "D.Elv", "Cut", "Fill", "Delta Height dH")))
+        Assert.Equal(4, written.Count(Function(line) line = Row("ArrayNo", "PtNo", "Height", "Distance", "StaffType", "ReferNo", "Meas-Type", "IsReferNo", "Elevation", "D.Elv", "Cut", "Fill", "Delta Height dH")))
         Assert.Equal({"BF", "CF-Ref", "CF"}, written.Where(Function(line) line.StartsWith("BF") Or line.StartsWith("CF")))
-        Assert.Equal(3, written.Count(Function(line) line = Row("", "", " [m]", " [m]", "", "", "", "", " [m]", " [m]", " [m]", " [m]", " [m]")))
+        Assert.Equal(4, written.Count(Function(line) line = Row("", "", " [m]", " [m]", "", "", "", "", " [m]", " [m]", " [m]", " [m]", " [m]")))
         Assert.Contains(Row("000001", "000002", "1.2000", "21.000", "Inverted", "0", "F", "1", "100.8000", "0.0000", "0.0000", "0.0000", "0.3000", ""), written)
         Assert.Contains(Row("000002", "000004", "1.1000", "16.000", "Upright", "1", "CF", "0", "100.4000", "100.2000", "0.2000", "0.0000", "0.0000", ""), written)
         Assert.Contains(Row("000002", "000005", "0.9000", "16.500", "Auto", "1", "CF", "0", "100.1000", "100.2000", "0.0000", "0.1000", "0.0000", ""), written)
+        Assert.Contains(Row("000003", "000006", "1.5000", "20.000", "Upright", "0", "Ref", "1", "0.0000", "0.0000", "0.0000", "0.0000", "0.0000", ""), written)
+        Assert.Contains(Row("000003", "000007", "1.2000", "21.000", "Upright", "0", "Target", "0", "0.0000", "0.0000", "0.0000", "0.0000", "0.3000", ""), written)
         Assert.EndsWith("Export to Ascii File completed", form.rtbDataExport.Text.TrimEnd())
     End Sub
 
