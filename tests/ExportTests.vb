@@ -95,8 +95,8 @@ Public Class ExportTests
     Public Sub AsciiDataListingWritesTheRecordsInMetres()
         ' A Ht-Delta pair after the cut/fill readings: they have no design elevation.
         File.AppendAllText(Path.Combine(Connected(0), "E_RECORD.TXT"),
-            "000003" & vbTab & "000006" & vbTab & "1500.0" & vbTab & "20000.0" & vbTab & "2" & vbTab & "0" & vbTab & "2" & vbTab & "1" & vbTab & "0.0" & vbTab & "0.0" & vbTab & "0.0" & vbCrLf &
-            "000003" & vbTab & "000007" & vbTab & "1200.0" & vbTab & "21000.0" & vbTab & "2" & vbTab & "0" & vbTab & "3" & vbTab & "0" & vbTab & "0.0" & vbTab & "0.0" & vbTab & "0.0" & vbCrLf)
+            Row("000003", "000006", "1500.0", "20000.0", "2", "0", "2", "1", "0.0", "0.0", "0.0") & vbCrLf &
+            Row("000003", "000007", "1200.0", "21000.0", "2", "0", "3", "0", "0.0", "0.0", "0.0") & vbCrLf)
 
         Dim written As String() = AsciiReport()
 
