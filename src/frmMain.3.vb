@@ -118,10 +118,10 @@ Partial Friend Class frmMain
                 cmDialog1Save.CheckPathExists = False
                 cmDialog1Save.DefaultExt = "txt"
                 cmDialog1Save.OverwritePrompt = False
-                cmDialog1Save.ShowDialog()
 
-                ' A name of four characters or fewer ends the export without writing any file.
-                If Len(cmDialog1Save.FileName) > 4 Then
+                ' Cancel, or a name of four characters or fewer, ends the export without writing
+                ' any file.
+                If cmDialog1Save.ShowDialog() = System.Windows.Forms.DialogResult.OK And Len(cmDialog1Save.FileName) > 4 Then
                     asciiExportFile = cmDialog1Save.FileName
                 Else
                     t.CurrentCulture = originalCulture
@@ -180,8 +180,8 @@ Partial Friend Class frmMain
                 'If j=99 Then continue, else Exit Do
                 'Compiler doesn't want to enter deviceFilesize for deviceFileContentByte
                 filesize = deviceFileSize
-                'Size must be filesize+1 as the first entry (=0) is not taken into account
-                ReDim deviceFileContentByte(filesize)
+                ' ReDim takes the upper bound, so filesize - 1 gives exactly filesize bytes.
+                ReDim deviceFileContentByte(filesize - 1)
 
                 If intSelectedLanguageIndex >= 0 Then
                     strBoxText = strBoxText + strLanguageText(5) + Chr(13) + Chr(10)
@@ -199,8 +199,8 @@ Partial Friend Class frmMain
 
                 ' Lets the status box repaint before the transfer call blocks the UI thread.
                 System.Windows.Forms.Application.DoEvents()
-                ' The returned count replaces deviceFileSize. The steps below go by filesize, not
-                ' by this value.
+                ' The transfer's status, 0 when it worked, replaces deviceFileSize. The steps
+                ' below go by filesize, and a failed transfer ends the export.
                 deviceFileSize = USBGetFile(deviceFileContentString(0), deviceFileContentByte(0), filesize)
                 sngFileNum = FreeFile()
 
@@ -211,7 +211,7 @@ Partial Friend Class frmMain
 
                 FileClose(sngFileNum)
 
-                If filesize > 0 Then
+                If filesize > 0 And deviceFileSize = 0 Then
                     Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
                     ' Opened with append False, so an existing file of that name is replaced.
                     ' OverwritePrompt is off, so the user is not asked first. Unicode writes
@@ -234,12 +234,13 @@ Partial Friend Class frmMain
                     End If
                     rtbDataExport.Text = strBoxText
 
-                    ' Split at tabs into linedata(1) to linedata(10). When no further tab is
-                    ' found, the current slot takes the rest of the line and splitting stops. A
-                    ' line with fewer fields therefore leaves the higher slots untouched.
+                    ' Split at tabs into linedata(1) to linedata(10); an empty field gives an
+                    ' empty slot. When no further tab is found, the current slot takes the rest
+                    ' of the line and splitting stops. A line with fewer fields therefore leaves
+                    ' the higher slots untouched.
                     Do Until k > 10
                         l = InStr(i, currentline, Chr(9))
-                        If l > i Then
+                        If l >= i Then
                             linedata(k) = Mid(currentline, i, l - i)
                             k = k + 1
                             i = l + 1
@@ -358,6 +359,9 @@ Partial Friend Class frmMain
                     'Get Line Data and Export to Ascii File
                     On Error Resume Next
                     Do While EOF(sngFileNum) <> True
+                        ' EOF raises an error only when the local copy could not be opened. The error is
+                        ' then shown and the export ends here, where skipping it would loop for ever.
+                        If Err.Number <> 0 Then Trap_err_Handler(deviceFile) : Exit Do
 
                         ' Parsing needs en-US again, because the end of the previous record
                         ' restored the user's culture.
@@ -381,7 +385,7 @@ Partial Friend Class frmMain
                             k = 1
                             Do Until k > 10
                                 l = InStr(j, dataline, Chr(9))
-                                If l > j Then
+                                If l >= j Then
                                     linedata(k) = Mid(dataline, j, l - j)
                                     k = k + 1
                                     j = l + 1
@@ -899,7 +903,9 @@ Partial Friend Class frmMain
                             For j = 1 To 13
                                 'Caution at the moment the text is hard coded as it
                                 'Should reflect the order of the data when saved to the file
-                                If j = 3 Or j = 9 Or j = 10 Or j = 11 Or j = 12 Or j = 13 Then  'Round off measured Values to User given Value; text values can be rounded too
+                                If (j = 3 Or j = 9 Or j = 10 Or j = 11 Or j = 12 Or j = 13) And Len(linedata(j)) > 0 Then  'Round off measured Values to User given Value; text values can be rounded too
+                                    ' A column left empty above stays empty, as numValue then
+                                    ' holds no value of this record.
                                     ' Metric: columns 3 and 9 to 13 are rounded to 4 decimals.
                                     ' With the Japanese language, rounding index 1 keeps 4
                                     ' decimals and any other index gives 3.
@@ -927,7 +933,7 @@ Partial Friend Class frmMain
                                             linedata(j) = Math.Round(numValue(j), 3)
                                         End If
                                     End If
-                                ElseIf j = 4 Then
+                                ElseIf j = 4 And Len(linedata(j)) > 0 Then
                                     ' Column 4 is kept one decimal coarser than the other measured
                                     ' columns. That means 3 decimals in metres, or 2 under the
                                     ' Japanese setting with any index other than 1, and 2 decimals
@@ -959,6 +965,8 @@ Partial Friend Class frmMain
                             'Count lines written
                             i = i + 1
                         End If
+                        ' A record's own errors are cleared, so only EOF's can end the loop above.
+                        Err.Clear()
                     Loop
 
                     ' E_RECORD.TXT is closed but left in the application folder.
@@ -975,8 +983,8 @@ Partial Friend Class frmMain
                     rtbDataExport.Text = strBoxText
                     t.CurrentCulture = originalCulture
                 Else
-                    ' Reached only when filesize is not positive. The culture is restored and the
-                    ' export ends.
+                    ' Reached when filesize is not positive or the transfer failed. The culture
+                    ' is restored and the export ends.
                     t.CurrentCulture = originalCulture
                     Exit Do
                 End If

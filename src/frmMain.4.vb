@@ -149,7 +149,8 @@ Partial Friend Class frmMain
                 End If
             End If
             FileSize = DataSize
-            ReDim ByteData(FileSize)
+            ' ReDim takes the upper bound, so FileSize - 1 gives exactly FileSize bytes.
+            ReDim ByteData(FileSize - 1)
 
             If intSelectedLanguageIndex >= 0 Then
                 Heading = Heading & strLanguageText(5) & vbCrLf
@@ -166,8 +167,8 @@ Partial Friend Class frmMain
             '
             Application.DoEvents()
 
-            ' DataSize now holds the transfer's return value. The buffer and the later check use
-            ' FileSize, the size queried above.
+            ' DataSize now holds the transfer's status, 0 when it worked. The buffer uses
+            ' FileSize, the size queried above, and a failed transfer ends the export.
             DataSize = USBGetFile(byteFilename(0), ByteData(0), FileSize)
             '   USB で Datafile を受け出し !!!
             '
@@ -180,7 +181,7 @@ Partial Friend Class frmMain
             FilePut(FileNummer, ByteData, index)
             FileClose(FileNummer)
             'File1 名のクローズ
-            If FileSize > 0 Then
+            If FileSize > 0 And DataSize = 0 Then
                 '
                 Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 
@@ -207,15 +208,15 @@ Partial Friend Class frmMain
                 Application.DoEvents()
 
                 ' Splits on tabs into StrExcel(1..10). Anything after the tenth tab is ignored. An
-                ' empty field (a tab right at posStart) or the last field puts the rest of the
-                ' line into the current slot and stops the split.
+                ' empty field (a tab right at posStart) gives an empty slot; the last field puts
+                ' the rest of the line into the current slot and stops the split.
                 Do While CountItems <= 10
                     '
                     '  DatenFeldzaehler := 10 = 1 File
                     ' セル位置が見つかれば
                     posEnd = InStr(posStart, strLine, Chr(9)) '
                     'Chr(9) = Tab の ASC-Message
-                    If posEnd > posStart Then
+                    If posEnd >= posStart Then
                         ' 文字列を取得し、StrExcel(n) に入れる
                         StrExcel(CountItems) = Mid(strLine, posStart, posEnd - posStart)
                         '
@@ -392,6 +393,9 @@ Partial Friend Class frmMain
                 '
                 'DataImportの実行
                 While Not EOF(FileNummer)
+                    ' EOF raises an error only when the local copy could not be opened. The error is
+                    ' then shown and the export ends here, where skipping it would loop for ever.
+                    If Err.Number <> 0 Then Trap_err_Handler(fileName) : Exit While
                     ' Only the computed columns 11..13 are cleared for each row. Columns 1..10 are
                     ' overwritten only as far as the split below reaches.
                     StrExcel(11) = ""
@@ -409,7 +413,7 @@ Partial Friend Class frmMain
 
                             posEnd = InStr(posStart, AltStrLine, Chr(9))
                             'Chr(9) = Tab の ASC-Message
-                            If posEnd > posStart Then
+                            If posEnd >= posStart Then
                                 ' 文字列を取得し、StrExcel(n) に入れる
 
                                 StrExcel(CountItems) = Mid(AltStrLine, posStart, posEnd - posStart)
@@ -1207,6 +1211,8 @@ Partial Friend Class frmMain
                         Next '4.表に値を入力する▲
                         HauptZeile = HauptZeile + 1
                     End If  'Len(AltStrLine) > 10 の超え
+                    ' A record's own errors are cleared, so only EOF's can end the loop above.
+                    Err.Clear()
                 End While  'While Not EOF(FileNummer)
 
                 ' Closes the record file once the last line has been read.

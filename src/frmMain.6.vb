@@ -127,9 +127,8 @@ Partial Friend Class frmMain
 
             Exit Sub
         Else
-            ' ReDim takes the upper bound, so the array holds lngFileSize + 1 bytes. The last byte
-            ' stays zero and is written to the file along with the rest.
-            ReDim RawDataArray(lngFileSize)
+            ' ReDim takes the upper bound, so the array holds exactly lngFileSize bytes.
+            ReDim RawDataArray(lngFileSize - 1)
             If intSelectedLanguageIndex >= 0 Then
                 strLog = strLog & strLanguageText(5) & vbNewLine
             Else
@@ -158,7 +157,8 @@ Partial Friend Class frmMain
             FileClose(FileNr)
             Dim strBuffer As String
 
-            If lngFileSize > 0 Then
+            ' I1 is the transfer's status, 0 when it worked; a failed transfer ends the export.
+            If lngFileSize > 0 And I1 = 0 Then
 
                 ' Reset to the default cursor after Excel is shown.
                 Cursor = System.Windows.Forms.Cursors.WaitCursor
@@ -178,12 +178,12 @@ Partial Friend Class frmMain
                 End If
                 rtbDataExport.Text = strLog
                 Application.DoEvents()
-                ' Splits the header on tabs into Str0(1) to Str0(10). The split stops at the first
-                ' empty field or when no tab is left, and the rest of the line goes into the
-                ' current slot. Text after a tenth tab is dropped.
+                ' Splits the header on tabs into Str0(1) to Str0(10); an empty field gives an empty
+                ' slot. The split stops when no tab is left, and the rest of the line goes into
+                ' the current slot. Text after a tenth tab is dropped.
                 Do While (k <= 10)
                     f = InStr(i, strBuffer, vbTab)
-                    If f > i Then
+                    If f >= i Then
                         Str0(k) = Mid(strBuffer, i, f - i)
 
                         k = k + 1
@@ -268,6 +268,9 @@ Partial Friend Class frmMain
                 On Error Resume Next
                 'loop through the exported data
                 Do While (Not EOF(FileNr))
+                    ' EOF raises an error only when the local copy could not be opened. The error is
+                    ' then shown and the export ends here, where skipping it would loop for ever.
+                    If Err.Number <> 0 Then Trap_err_Handler(data) : Exit Do
                     ' Clears all 13 slots so a short line cannot inherit fields from the previous
                     ' record. Slots 11 to 13 are set only by cut/fill and Target records, and the
                     ' Len checks at the unit conversion rely on them being empty otherwise.
@@ -284,13 +287,13 @@ Partial Friend Class frmMain
                         i = 1
                         k = 1
                         ' Same split as for the header. Example: "a<tab><tab>b" gives Str0(1) =
-                        ' "a" and Str0(2) = "<tab>b", because an empty field ends the split.
+                        ' "a", an empty Str0(2) and Str0(3) = "b".
                         ' Fields used below: 2 is written to the PtID column, 3 is the staff
                         ' reading, 4 the distance, 5 the orientation code, 7 the record code, 8 a
                         ' flag, 9 the elevation and 10 the D.ELV of cut/fill records.
                         Do While (k <= 10)
                             f = InStr(i, data, vbTab)
-                            If f > i Then
+                            If f >= i Then
                                 Str0(k) = Mid(data, i, f - i)
 
                                 k = k + 1
@@ -2214,6 +2217,8 @@ Partial Friend Class frmMain
                         End If
                         ResultRows = ResultRows + 1
                     End If
+                    ' A record's own errors are cleared, so only EOF's can end the loop above.
+                    Err.Clear()
                 Loop
                 FileClose(FileNr)
 

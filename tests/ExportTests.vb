@@ -33,7 +33,8 @@ Public Class ExportTests
 
     <Fact>
     Public Sub ExcelDataListingReportsTheRecordsInFeet()
-        Connected(1)
+        ' A Ht/Dist reading with no ReferNo after the records.
+        File.AppendAllText(Path.Combine(Connected(1), "E_RECORD.TXT"), Row("000003", "000006", "1300.0", "18000.0", "2", "", "2", "0", "0.0", "0.0", "0.0") & vbCrLf)
         Dim messages As List(Of String) = Nothing
 
         Dim shown As String() = Lines(Ui.Shown(Sub() messages = Ui.Run(Sub() form.cmdDataTransfer.PerformClick())))
@@ -42,21 +43,23 @@ Public Class ExportTests
         Assert.StartsWith("Sprinter: Excel Data Report, ", shown(0))
         Assert.StartsWith("Data-Report ", shown(1))
         Dim units As String = Row("", "", " [int. ft]", " [int. ft]", "", "", "", "", " [int. ft]", " [int. ft]", " [int. ft]", " [int. ft]", " [int. ft]")
-        Assert.Equal(4, shown.Count(Function(line) line = units))
+        Assert.Equal(5, shown.Count(Function(line) line = units))
         Assert.Equal("Sprinter Data Listing Reports", shown(2))
-        Assert.Equal(4, shown.Count(Function(line) line = Row("ArrayNo", "PtNo", "Height", "Distance", "StaffType", "ReferNo", "Meas-Type", "IsReferNo", "Elevation", "D.Elv", "Cut", "Fill", "Delta Height dH")))
+        Assert.Equal(5, shown.Count(Function(line) line = Row("ArrayNo", "PtNo", "Height", "Distance", "StaffType", "ReferNo", "Meas-Type", "IsReferNo", "Elevation", "D.Elv", "Cut", "Fill", "Delta Height dH")))
         Assert.Equal({"BF", "CF-Ref", "CF"}, shown.Where(Function(line) line.StartsWith("BF") Or line.StartsWith("CF")))
         Assert.Contains(Row("000001", "000001", "4.921", "65.62", "Upright", "0", "B", "1", "329.724", "", "", "", ""), shown)
         Assert.Contains(Row("000001", "000002", "3.937", "68.90", "Inverted", "0", "F", "1", "330.709", "", "", "", "0.984"), shown)
         Assert.Contains(Row("000002", "000003", "3.281", "49.21", "Upright", "1", "CF-Ref", "1", "329.724", "", "", "", ""), shown)
         Assert.Contains(Row("000002", "000004", "3.609", "52.49", "Upright", "1", "CF", "0", "329.396", "328.740", "0.656", "", ""), shown)
         Assert.Contains(Row("000002", "000005", "2.953", "54.13", "Auto", "1", "CF", "0", "328.412", "328.740", "", "0.328", ""), shown)
+        Assert.Contains(Row("000003", "000006", "4.265", "59.06", "Upright", "", "", "0", "0.000", "", "", "", ""), shown)
         Assert.EndsWith("Exporting Data to Excel", form.rtbDataExport.Text.TrimEnd())
     End Sub
 
     <Fact>
     Public Sub ExcelFieldBookReportsTheRecordsInUsFeet()
-        Connected(2)
+        ' A Ht/Dist reading with no ReferNo after the records.
+        File.AppendAllText(Path.Combine(Connected(2), "E_RECORD.TXT"), Row("000003", "000006", "1300.0", "18000.0", "2", "", "2", "0", "0.0", "0.0", "0.0") & vbCrLf)
         Dim messages As List(Of String) = Nothing
 
         Dim shown As String() = Lines(Ui.Shown(Sub() messages = Ui.Run(Sub() form.Command1.PerformClick())))
@@ -71,7 +74,33 @@ Public Class ExportTests
         Assert.Contains(Row("000003", "3.281", "49.21", "", "", "", "329.724", "Upright"), shown)
         Assert.Contains(Row("000004", "3.609", "52.49", "0.656", "", "328.740", "329.396", "Upright"), shown)
         Assert.Contains(Row("000005", "2.953", "54.13", "", "0.328", "328.740", "328.411", "Auto"), shown)
+        Assert.Contains(Row("000006", "4.265", "59.06", "Upright"), shown)
     End Sub
+
+    ''' <summary>
+    ''' The save dialog's controls, its own and theirs.
+    ''' </summary>
+    Private Shared Function AllControls(dialog As Form) As List(Of Control)
+        Dim found As New List(Of Control) From {dialog}
+        Dim i As Integer = 0
+        While i < found.Count
+            found.AddRange(found(i).Controls.Cast(Of Control))
+            i += 1
+        End While
+        Return found
+    End Function
+
+    ''' <summary>
+    ''' In the save dialog, types the name of a new report, made empty first so that the dialog
+    ''' does not ask to create it, and clicks Save. Returns the report's name.
+    ''' </summary>
+    Private Shared Function Save(dialog As Form) As String
+        Dim report As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".txt")
+        File.WriteAllText(report, "")
+        AllControls(dialog).OfType(Of ComboBox).First(Function(box) box.Text.StartsWith("ASCII_")).Text = report
+        AllControls(dialog).OfType(Of Button).First(Function(button) button.Text = "Save").PerformClick()
+        Return report
+    End Function
 
     ''' <summary>
     ''' Clicks ASCII Data Listing, names a new report in the save dialog, checks that no message
@@ -80,12 +109,7 @@ Public Class ExportTests
     Private Function AsciiReport() As String()
         Dim report As String = Nothing
 
-        Dim messages As List(Of String) = Ui.Run(Sub() form.cmdAsciiExport.PerformClick(),
-                                                 Sub(dialog)
-                                                     report = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".txt")
-                                                     form.cmDialog1Save.FileName = report
-                                                     dialog.DialogResult = DialogResult.OK
-                                                 End Sub)
+        Dim messages As List(Of String) = Ui.Run(Sub() form.cmdAsciiExport.PerformClick(), Sub(dialog) report = Save(dialog))
 
         Assert.Empty(messages)
         Return Lines(File.ReadAllText(report, Text.Encoding.Unicode))
@@ -93,22 +117,35 @@ Public Class ExportTests
 
     <Fact>
     Public Sub AsciiDataListingWritesTheRecordsInMetres()
-        ' A Ht-Delta pair after the cut/fill readings: they have no design elevation.
-        File.AppendAllText(Path.Combine(Connected(0), "E_RECORD.TXT"),
-            Row("000003", "000006", "1500.0", "20000.0", "2", "0", "2", "1", "0.0", "0.0", "0.0") & vbCrLf &
-            Row("000003", "000007", "1200.0", "21000.0", "2", "0", "3", "0", "0.0", "0.0", "0.0") & vbCrLf)
+        ' A Ht-Delta pair after the cut/fill readings: they have no design elevation. Then a BFFB
+        ' station, whose mean has no height or distance, and a Ht/Dist reading with no ReferNo.
+        File.AppendAllText(Path.Combine(Connected(0), "E_RECORD.TXT"), String.Join(vbCrLf, {
+            Row("000003", "000006", "1500.0", "20000.0", "2", "0", "2", "1", "0.0", "0.0", "0.0"),
+            Row("000003", "000007", "1200.0", "21000.0", "2", "0", "3", "0", "0.0", "0.0", "0.0"),
+            Row("000004", "000008", "1500.0", "20000.0", "2", "0", "51", "1", "0.0", "0.0", "0.0"),
+            Row("000004", "000009", "1200.0", "21000.0", "2", "0", "52", "1", "0.0", "0.0", "0.0"),
+            Row("000004", "000010", "1202.0", "21000.0", "2", "0", "53", "1", "0.0", "0.0", "0.0"),
+            Row("000004", "000011", "1498.0", "20000.0", "2", "0", "54", "1", "0.0", "0.0", "0.0"),
+            Row("000004", "000012", "0.0", "0.0", "2", "0", "55", "1", "0.0", "0.0", "0.0"),
+            Row("000005", "000013", "1300.0", "18000.0", "2", "", "2", "0", "0.0", "0.0", "0.0")}) & vbCrLf)
+        Dim cancel As Action(Of Form) = Sub(dialog) AllControls(dialog).OfType(Of Button).First(Function(button) button.Text = "Cancel").PerformClick()
 
+        Assert.Empty(Ui.Run(Sub() form.cmdAsciiExport.PerformClick(), cancel))
+        Assert.Equal("", form.rtbDataExport.Text)
+        Assert.Empty(Directory.GetFiles(Ui.ProgramFolder, "ASCII_*"))
         Dim written As String() = AsciiReport()
 
         Assert.StartsWith("Sprinter: ASCII Data Listing: ", written(0))
-        Assert.Equal(4, written.Count(Function(line) line = Row("ArrayNo", "PtNo", "Height", "Distance", "StaffType", "ReferNo", "Meas-Type", "IsReferNo", "Elevation", "D.Elv", "Cut", "Fill", "Delta Height dH")))
-        Assert.Equal({"BF", "CF-Ref", "CF"}, written.Where(Function(line) line.StartsWith("BF") Or line.StartsWith("CF")))
-        Assert.Equal(4, written.Count(Function(line) line = Row("", "", " [m]", " [m]", "", "", "", "", " [m]", " [m]", " [m]", " [m]", " [m]")))
-        Assert.Contains(Row("000001", "000002", "1.2000", "21.000", "Inverted", "0", "F", "1", "100.8000", "0.0000", "0.0000", "0.0000", "0.3000", ""), written)
-        Assert.Contains(Row("000002", "000004", "1.1000", "16.000", "Upright", "1", "CF", "0", "100.4000", "100.2000", "0.2000", "0.0000", "0.0000", ""), written)
-        Assert.Contains(Row("000002", "000005", "0.9000", "16.500", "Auto", "1", "CF", "0", "100.1000", "100.2000", "0.0000", "0.1000", "0.0000", ""), written)
-        Assert.Contains(Row("000003", "000006", "1.5000", "20.000", "Upright", "0", "Ref", "1", "0.0000", "0.0000", "0.0000", "0.0000", "0.0000", ""), written)
-        Assert.Contains(Row("000003", "000007", "1.2000", "21.000", "Upright", "0", "Target", "0", "0.0000", "0.0000", "0.0000", "0.0000", "0.3000", ""), written)
+        Assert.Equal(6, written.Count(Function(line) line = Row("ArrayNo", "PtNo", "Height", "Distance", "StaffType", "ReferNo", "Meas-Type", "IsReferNo", "Elevation", "D.Elv", "Cut", "Fill", "Delta Height dH")))
+        Assert.Equal({"BF", "CF-Ref", "CF", "BFFB"}, written.Where(Function(line) line.StartsWith("BF") Or line.StartsWith("CF")))
+        Assert.Equal(6, written.Count(Function(line) line = Row("", "", " [m]", " [m]", "", "", "", "", " [m]", " [m]", " [m]", " [m]", " [m]")))
+        Assert.Contains(Row("000001", "000002", "1.2000", "21.000", "Inverted", "0", "F", "1", "100.8000", "", "", "", "0.3000", ""), written)
+        Assert.Contains(Row("000002", "000004", "1.1000", "16.000", "Upright", "1", "CF", "0", "100.4000", "100.2000", "0.2000", "", "", ""), written)
+        Assert.Contains(Row("000002", "000005", "0.9000", "16.500", "Auto", "1", "CF", "0", "100.1000", "100.2000", "", "0.1000", "", ""), written)
+        Assert.Contains(Row("000003", "000006", "1.5000", "20.000", "Upright", "0", "Ref", "1", "0.0000", "", "", "", "", ""), written)
+        Assert.Contains(Row("000003", "000007", "1.2000", "21.000", "Upright", "0", "Target", "0", "0.0000", "", "", "", "0.3000", ""), written)
+        Assert.Contains(Row("000004", "000012", "", "", "Upright", "0", "BFFB-Mean", "1", "0.0000", "", "", "", "0.2980", ""), written)
+        Assert.Contains(Row("000005", "000013", "1.3000", "18.000", "Upright", "", "", "0", "0.0000", "", "", "", "", ""), written)
         Assert.EndsWith("Export to Ascii File completed", form.rtbDataExport.Text.TrimEnd())
     End Sub
 
@@ -128,11 +165,31 @@ Public Class ExportTests
         Dim exports As Button() = {form.cmdDataTransfer, form.Command1, form.cmdAsciiExport}
 
         For Each export As Button In exports
-            Dim messages As List(Of String) = Ui.Run(Sub() export.PerformClick(), Sub(dialog) dialog.DialogResult = DialogResult.OK)
+            Dim messages As List(Of String) = Ui.Run(Sub() export.PerformClick(), Sub(dialog) Save(dialog))
 
             Assert.Equal({53}, messages.Select(AddressOf Ui.ErrorNumber))
             Assert.EndsWith("Data export cancelled", form.rtbDataExport.Text.TrimEnd())
         Next
+    End Sub
+
+    <Fact>
+    Public Sub ExportsEndWhenTheRecordsCannotBeCopied()
+        Connected(0)
+        ' A folder where the local copy of the records goes: it can be neither written nor read.
+        Dim copy As String = Path.Combine(Ui.ProgramFolder, "E_RECORD.TXT")
+        Directory.CreateDirectory(copy)
+        Dim exports As Button() = {form.cmdDataTransfer, form.Command1, form.cmdAsciiExport}
+
+        Try
+            For Each export As Button In exports
+                Dim messages As List(Of String) = Nothing
+                Ui.Shown(Sub() messages = Ui.Run(Sub() export.PerformClick(), Sub(dialog) Save(dialog)))
+
+                Assert.Equal({"Error encountered while trying to open file, please retry."}, messages)
+            Next
+        Finally
+            Directory.Delete(copy)
+        End Try
     End Sub
 
     <Fact>
