@@ -65,9 +65,9 @@ ConnComsUSB:        If MsgBox(IcomMsg, CBstyle, CBMsg) <> 1 Then Exit Sub ' Canc
                     End If
                     System.Windows.Forms.Application.DoEvents()
                     ' If the instrument reports an empty serial, the previous identity is written
-                    ' back to it and saved. Asc raises an error on an empty character, so the
-                    ' stored name needs 12 characters and the type and serial need 8. Otherwise
-                    ' control jumps to ErrHandler.
+                    ' back to it and saved: 12 bytes of name, 8 of type and 8 of serial, each
+                    ' padded with zero bytes past the end of its text, as Asc of an empty
+                    ' character would raise an error.
                     If Len(Trim(gstrSerNo)) = 0 Then
                         intIsChinavariant = 0
                         If Len(Trim(backupstrSerNo)) > 0 Then
@@ -75,17 +75,17 @@ ConnComsUSB:        If MsgBox(IcomMsg, CBstyle, CBMsg) <> 1 Then Exit Sub ' Canc
                             gstrProdType = backupstrProdType
                             gstrSerNo = backupstrSerNo
                             For i = 1 To 12 ' write product name
-                                USBStringByte(i - 1) = Asc((Mid(gstrProdName, i, 1)))
+                                USBStringByte(i - 1) = Asc(Mid(gstrProdName, i, 1) & Chr(0))
                             Next i
 
                             Call USBSetProductName(USBStringByte(0))
 
                             For i = 1 To 8
-                                USBStringByte(i - 1) = Asc((Mid(gstrProdType, i, 1)))
+                                USBStringByte(i - 1) = Asc(Mid(gstrProdType, i, 1) & Chr(0))
                             Next i
                             Call USBSetProductType(USBStringByte(0))
                             For i = 1 To 8 ' write serial Nr
-                                USBStringByte(i - 1) = Asc((Mid(gstrSerNo, i, 1)))
+                                USBStringByte(i - 1) = Asc(Mid(gstrSerNo, i, 1) & Chr(0))
                             Next i
                             Call USBSetSerialNo(USBStringByte(0))
                             Call USBSaveSettings()

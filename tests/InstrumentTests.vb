@@ -41,6 +41,21 @@ Public Class InstrumentTests
     End Sub
 
     <Fact>
+    Public Sub ConnectGivesAnInstrumentWithoutSerialTheLastIdentity()
+        Ui.PlugIn()
+        Ui.Start(form)
+        Ui.Connect(form)
+        Dim device As String = Ui.PlugIn("SerialNo=", "Unit=2")
+
+        Dim messages As List(Of String) = Ui.Connect(form)
+
+        Assert.Equal(1, messages.Count)
+        Dim saved As Dictionary(Of String, String) = Ui.InstrumentSettings(device)
+        Assert.Equal({"12345678", "Standard", "Sprinter250"}, {saved("SerialNo"), saved("ProductType"), saved("ProductName")})
+        Assert.True(form._optUnit_2.Checked)
+    End Sub
+
+    <Fact>
     Public Sub NextInstrumentClearsTheWindow()
         Ui.PlugIn("Unit=1", "AverageNr=7")
         Ui.Start(form)
