@@ -46,6 +46,8 @@ Friend Class frmManualRecovery
 			
 			Download_TempFile = "SETTINGS.BHB"
 			DownloadFilehandle = FreeFile
+			' FileLen raises an error for a missing file, where FileOpen would make it empty.
+			lngVal = FileLen(Download_TempFile)
 			FileOpen(DownloadFilehandle, Download_TempFile, OpenMode.Binary, OpenAccess.ReadWrite)
 			
 			lngVal = LOF(DownloadFilehandle)
@@ -101,6 +103,8 @@ Friend Class frmManualRecovery
 			Download_TempFile = "E_CONFIG.TXT"
 			
 			DownloadFilehandle = FreeFile
+			' FileLen raises an error for a missing file, where FileOpen would make it empty.
+			lngVal = FileLen(Download_TempFile)
 			FileOpen(DownloadFilehandle, Download_TempFile, OpenMode.Binary, OpenAccess.ReadWrite)
 			
 			lngVal = LOF(DownloadFilehandle)

@@ -47,13 +47,19 @@ Public Class RecoveryAndReleaseTests
 
     <Fact>
     Public Sub ManualRecoveryRefusesWhatItCannotRecover()
-        Ui.PlugIn()
+        Dim device As String = Ui.PlugIn()
         Ui.Start(form)
         Assert.StartsWith("USB Connection not valid", Ui.Run(Sub() form.cmdManualRecovery.PerformClick()).Single())
         Ui.Connect(form)
 
         Assert.StartsWith("Backup of Instrument 87654321 was not found", Recover("87654321").Last())
         Assert.StartsWith("Actual Value is not a number!", Recover("SN-1").Last())
+        ' A backup without its settings file sends the instrument nothing.
+        Directory.CreateDirectory(backup)
+        File.WriteAllText(Path.Combine(backup, "E_CONFIG.TXT"), "OpticScale=1.0012" & vbCrLf)
+        Assert.StartsWith("Backup of Instrument 12345678 was not found", Recover("12345678").Last())
+        Assert.False(File.Exists(Path.Combine(device, "SETTINGS.BHB")))
+        Assert.False(File.Exists(Path.Combine(backup, "SETTINGS.BHB")))
     End Sub
 
     ''' <summary>
