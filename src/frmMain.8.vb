@@ -256,6 +256,11 @@ Partial Friend Class frmMain
 ErrorHandler:
         Errorhandler(3, "")
         myThread.CurrentCulture = myCult
+        ' An error while Excel reads the workbook quits it as the normal path does.
+        If Not objExcel Is Nothing Then
+            objExcel.Application.DisplayAlerts = False
+            objExcel.Application.Quit()
+        End If
 
     End Sub
 #End Region

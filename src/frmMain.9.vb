@@ -397,6 +397,7 @@ ErrHandler:
 
     Private Sub cboAppLanguageSelector_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboAppLanguageSelector.SelectedIndexChanged
         On Error GoTo ErrHandler
+        Dim xlApp As Object
         ' This ignores selection changes raised while the selector is being filled at startup.
         If intFirstBoot <= 0 Then Exit Sub
         strLanguageSelected = cboAppLanguageSelector.SelectedItem
@@ -405,7 +406,7 @@ ErrHandler:
         ' sheet is used.
         If My.Computer.FileSystem.FileExists(My.Application.Info.DirectoryPath & "\Translation_Dataloader.xls") And intSelectedLanguageIndex >= 0 Then
             Dim newWorkSheet As Microsoft.Office.Interop.Excel.Worksheet
-            Dim xlApp As Object = New Microsoft.Office.Interop.Excel.Application
+            xlApp = New Microsoft.Office.Interop.Excel.Application
             newWorkSheet = xlApp.Workbooks.Open(My.Application.Info.DirectoryPath & "\Translation_Dataloader.xls").Worksheets(1)
 
             Dim xx As Short
@@ -455,6 +456,11 @@ ErrHandler:
         Exit Sub
 ErrHandler:
         Call Errorhandler(3, "")
+        ' An error while Excel reads the workbook quits it as the normal path does.
+        If Not xlApp Is Nothing Then
+            xlApp.Application.DisplayAlerts = False
+            xlApp.Application.Quit()
+        End If
     End Sub
 
 
