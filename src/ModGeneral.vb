@@ -387,7 +387,9 @@ Module ModGeneral
         INI_FileHandle = FreeFile()
         ' The file is written in Binary mode at explicit byte positions. nPointer starts at 1 and
         ' each write advances it by the length just written, so every section follows the previous
-        ' one directly.
+        ' one directly. Binary mode does not shorten an existing file, so an older one is deleted
+        ' first and none of its longer content is left behind the new.
+        If My.Computer.FileSystem.FileExists(INI_FileName) Then My.Computer.FileSystem.DeleteFile(INI_FileName)
         FileOpen(INI_FileHandle, INI_FileName, OpenMode.Binary)
         Dim nPointer, i As Integer
         Dim strTmp As String
