@@ -343,13 +343,13 @@ Error_GetInstrExposureTime:
         Dim lngExptmp As Int32
         If lngExpTime > 15000 Then lngExptmp = 450000 _
         Else lngExptmp = 12000
-        ' The time is set before the exposure mode is switched to 1. Neither call's return code is
-        ' stored, so intReCode still holds whatever the previous call left.
-        USBSetExpTime(lngExptmp)
+        ' The time is set before the exposure mode is switched to 1, which is sent only when the
+        ' time was taken. intReCode keeps the first nonzero return code, or 0.
+        intReCode = USBSetExpTime(lngExptmp)
 
         Dim lngVal As Int32
         lngVal = 1
-        USBSetExposureMode(lngVal)
+        If intReCode = 0 Then intReCode = USBSetExposureMode(lngVal)
 
         Exit Sub
 

@@ -64,7 +64,8 @@ Partial Friend Class frmMain
             dblDist = (Input_Val / 1000) * 3.2808333333333333 'meters per mm / difference
 
             ' Fix truncates toward zero, so a negative distance keeps its sign only in feet, and
-            ' Abs keeps the inch and sixteenth parts positive.
+            ' Abs keeps the inch and sixteenth parts positive. Under one foot the sign is put in
+            ' front of the 0 feet below.
             feet = Fix(dblDist) 'integer
             dblDist = Math.Abs(dblDist - feet) * 12
             inches = Fix(dblDist)
@@ -95,6 +96,7 @@ Partial Friend Class frmMain
             ' Fields are separated by "*", and the inch and sixteenth fields are zero-padded to
             ' two digits.
             strDist = CStr(feet) & "*"
+            If feet = 0 And Input_Val < 0 Then strDist = "-" & strDist
 
             If inches < 10 Then
                 strDist = strDist & "0" & CStr(inches) & "*"
@@ -111,7 +113,7 @@ Partial Friend Class frmMain
         Else
             dblDist = Input_Val / 1000
 
-            dblDist = Math.Round(Input_Val, 6)
+            dblDist = Math.Round(dblDist, 6)
             strDist = CStr(dblDist)
 
         End If

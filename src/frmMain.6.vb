@@ -822,7 +822,7 @@ Partial Friend Class frmMain
                             ' print variable detail type td   Print Type of Operation
                             PrevMeasType = 10
                             If intSelectedLanguageIndex >= 0 Then
-                                If Not DETail_Type = strLanguageText(24) Then RepeatCnt = 1
+                                If DETail_Type = strLanguageText(24) Then RepeatCnt = 1
                             Else
                                 If DETail_Type = "Ht-Delta" Then
                                     RepeatCnt = 1
@@ -1406,8 +1406,7 @@ Partial Friend Class frmMain
                                 End If
                             End If
                             ' Forward and return sequences write the point ID on the rows of steps
-                            ' 1, 3, 7 and 9. The forward sequence stores LastPtID and ActivePtID
-                            ' at steps 3 and 9.
+                            ' 1, 3, 7 and 9, and store LastPtID and ActivePtID at steps 3 and 9.
                             If (intSelectedLanguageIndex < 0 And StrComp(strActualMeasType, "2nd Order Forward Direction") = 0) Or (intSelectedLanguageIndex >= 0 And StrComp(strActualMeasType, strLanguageText(68)) = 0) Then
                                 If (MeasTypeMem = 1 Or MeasTypeMem = 3) Then
                                     objSheet.Cells(ResultRows, 1) = Str0(2)
@@ -1425,7 +1424,7 @@ Partial Friend Class frmMain
                             ElseIf (intSelectedLanguageIndex < 0 And StrComp(strActualMeasType, "2nd Order Return Direction") = 0) Or (intSelectedLanguageIndex >= 0 And StrComp(strActualMeasType, strLanguageText(69)) = 0) Then
                                 If (MeasTypeMem = 1 Or MeasTypeMem = 3) Then
                                     objSheet.Cells(ResultRows, 1) = Str0(2)
-                                    If MeasTypeMem = 4 Then
+                                    If MeasTypeMem = 3 Then
                                         LastPtID = Str0(2)
                                         ActivePtID = Str0(9)
                                     End If
@@ -1832,10 +1831,11 @@ Partial Friend Class frmMain
                                     End If
                                 End If
                             End If
-                            ' BBFF writes the point ID on the rows of step 1 and step 4.
+                            ' BBFF writes the point ID on the rows of step 1 and step 4, and stores
+                            ' LastPtID and ActivePtID at step 4.
                             If (MeasTypeMem = 1 Or MeasTypeMem = 4) Then
                                 objSheet.Cells(ResultRows, 1) = Str0(2)
-                                If MeasTypeMem = 3 Then
+                                If MeasTypeMem = 4 Then
                                     LastPtID = Str0(2)
                                     ActivePtID = Str0(9)
                                 End If

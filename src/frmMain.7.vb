@@ -31,25 +31,26 @@ Partial Friend Class frmMain
             FontView.SelectedNode = FontView.Nodes(FontView.Nodes.Count - 1)
             K_Count = K_Count + 1
             ' The key is built as "NC" & NodeKey + 1. Addition binds tighter than concatenation,
-            ' so the keys are "NC2" to "NC7", with no "NC5" because entry 4 is skipped.
+            ' so the keys are "NC2" to "NC7", with no "NC5" because entry 4 is skipped. Each child
+            ' just added, the root's last node, is then named by K_Count.
             For NodeKey = 1 To 6
                 strNodeText = Trim(Font_Array(NodeKey))
                 Select Case NodeKey
                     Case 1
                         FontView.SelectedNode.Nodes.Add("NC" & NodeKey + 1, "File Vers: " & strNodeText)
-                        FontView.Nodes(FontView.Nodes.Count - 1).Name = K_Count
+                        FontView.SelectedNode.LastNode.Name = K_Count
                     Case 2
                         FontView.SelectedNode.Nodes.Add("NC" & NodeKey + 1, "File Type: " & strNodeText)
-                        FontView.Nodes(FontView.Nodes.Count - 1).Name = K_Count
+                        FontView.SelectedNode.LastNode.Name = K_Count
                     Case 3
                         FontView.SelectedNode.Nodes.Add("NC" & NodeKey + 1, "Release: " & strNodeText)
-                        FontView.Nodes(FontView.Nodes.Count - 1).Name = K_Count
+                        FontView.SelectedNode.LastNode.Name = K_Count
                     Case 5
                         FontView.SelectedNode.Nodes.Add("NC" & NodeKey + 1, "Variant: " & strNodeText)
-                        FontView.Nodes(FontView.Nodes.Count - 1).Name = K_Count
+                        FontView.SelectedNode.LastNode.Name = K_Count
                     Case 6
                         FontView.SelectedNode.Nodes.Add("NC" & NodeKey + 1, "Manufact.: " & strNodeText)
-                        FontView.Nodes(FontView.Nodes.Count - 1).Name = K_Count
+                        FontView.SelectedNode.LastNode.Name = K_Count
                 End Select
                 ' The counter also advances for the skipped entry 4, so after the loop it equals 7
                 ' and stays in step with NodeKey.

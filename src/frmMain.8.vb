@@ -315,24 +315,24 @@ ErrorHandler:
 
             For intIndex = 1 To 6
                 strNodeName = Trim(Layout_Array(intIndex))
-                ' Elements 1, 2, 3, 5 and 6 become children of the root. K_Count still advances
-                ' for 4.
+                ' Elements 1, 2, 3, 5 and 6 become children of the root, each named by K_Count
+                ' once added. K_Count still advances for 4.
                 Select Case intIndex
                     Case 1
                         LayoutView.SelectedNode.Nodes.Add("NC" & (intIndex + 1), "File Vers: " & strNodeName)
-                        LayoutView.Nodes(LayoutView.Nodes.Count - 1).Name = CStr(K_Count)
+                        LayoutView.SelectedNode.LastNode.Name = CStr(K_Count)
                     Case 2
                         LayoutView.SelectedNode.Nodes.Add("NC" & (intIndex + 1), "File Type: " & strNodeName)
-                        LayoutView.Nodes(LayoutView.Nodes.Count - 1).Name = CStr(K_Count)
+                        LayoutView.SelectedNode.LastNode.Name = CStr(K_Count)
                     Case 3
                         LayoutView.SelectedNode.Nodes.Add("NC" & (intIndex + 1), "Release: " & strNodeName)
-                        LayoutView.Nodes(LayoutView.Nodes.Count - 1).Name = CStr(K_Count)
+                        LayoutView.SelectedNode.LastNode.Name = CStr(K_Count)
                     Case 5
                         LayoutView.SelectedNode.Nodes.Add("NC" & (intIndex + 1), "Variant: " & strNodeName)
-                        LayoutView.Nodes(LayoutView.Nodes.Count - 1).Name = CStr(K_Count)
+                        LayoutView.SelectedNode.LastNode.Name = CStr(K_Count)
                     Case 6
                         LayoutView.SelectedNode.Nodes.Add("NC" & (intIndex + 1), "Manufact.: " & strNodeName)
-                        LayoutView.Nodes(LayoutView.Nodes.Count - 1).Name = CStr(K_Count)
+                        LayoutView.SelectedNode.LastNode.Name = CStr(K_Count)
                 End Select
                 K_Count = K_Count + 1
             Next intIndex
