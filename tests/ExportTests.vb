@@ -15,6 +15,19 @@ Public Class ExportTests
         "000002" & vbTab & "000004" & vbTab & "1100.0" & vbTab & "16000.0" & vbTab & "2" & vbTab & "1" & vbTab & "103" & vbTab & "0" & vbTab & "100400.0" & vbTab & "100200.0" & vbTab & "0.0" & vbCrLf &
         "000002" & vbTab & "000005" & vbTab & "900.0" & vbTab & "16500.0" & vbTab & "0" & vbTab & "1" & vbTab & "103" & vbTab & "0" & vbTab & "100100.0" & vbTab & "100200.0" & vbTab & "0.0" & vbCrLf
 
+    ''' <summary>
+    ''' A Ht/Dist reading whose ReferNo field is empty, to follow the records.
+    ''' </summary>
+    Private Const HtDistWithoutReferNo As String =
+        "000003" & vbTab & "000006" & vbTab & "1300.0" & vbTab & "18000.0" & vbTab & "2" & vbTab & "" & vbTab & "2" & vbTab & "0" & vbTab & "0.0" & vbTab & "0.0" & vbTab & "0.0" & vbCrLf
+
+    ''' <summary>
+    ''' The buttons of the three exports.
+    ''' </summary>
+    Private Function Exports() As Button()
+        Return {form.cmdDataTransfer, form.Command1, form.cmdAsciiExport}
+    End Function
+
     Private Function Connected(unit As Integer) As String
         Dim device As String = Ui.PlugIn("Unit=" & unit)
         File.WriteAllText(Path.Combine(device, "E_RECORD.TXT"), Records)
@@ -33,8 +46,7 @@ Public Class ExportTests
 
     <Fact>
     Public Sub ExcelDataListingReportsTheRecordsInFeet()
-        ' A Ht/Dist reading with no ReferNo after the records.
-        File.AppendAllText(Path.Combine(Connected(1), "E_RECORD.TXT"), Row("000003", "000006", "1300.0", "18000.0", "2", "", "2", "0", "0.0", "0.0", "0.0") & vbCrLf)
+        File.AppendAllText(Path.Combine(Connected(1), "E_RECORD.TXT"), HtDistWithoutReferNo)
         Dim messages As List(Of String) = Nothing
 
         Dim shown As String() = Lines(Ui.Shown(Sub() messages = Ui.Run(Sub() form.cmdDataTransfer.PerformClick())))
@@ -58,8 +70,7 @@ Public Class ExportTests
 
     <Fact>
     Public Sub ExcelFieldBookReportsTheRecordsInUsFeet()
-        ' A Ht/Dist reading with no ReferNo after the records.
-        File.AppendAllText(Path.Combine(Connected(2), "E_RECORD.TXT"), Row("000003", "000006", "1300.0", "18000.0", "2", "", "2", "0", "0.0", "0.0", "0.0") & vbCrLf)
+        File.AppendAllText(Path.Combine(Connected(2), "E_RECORD.TXT"), HtDistWithoutReferNo)
         Dim messages As List(Of String) = Nothing
 
         Dim shown As String() = Lines(Ui.Shown(Sub() messages = Ui.Run(Sub() form.Command1.PerformClick())))
@@ -162,9 +173,8 @@ Public Class ExportTests
     <Fact>
     Public Sub ExportsOfAnInstrumentWithoutRecordsAreCancelled()
         File.Delete(Path.Combine(Connected(0), "E_RECORD.TXT"))
-        Dim exports As Button() = {form.cmdDataTransfer, form.Command1, form.cmdAsciiExport}
 
-        For Each export As Button In exports
+        For Each export As Button In Exports()
             Dim messages As List(Of String) = Ui.Run(Sub() export.PerformClick(), Sub(dialog) Save(dialog))
 
             Assert.Equal({53}, messages.Select(AddressOf Ui.ErrorNumber))
@@ -178,10 +188,9 @@ Public Class ExportTests
         ' A folder where the local copy of the records goes: it can be neither written nor read.
         Dim copy As String = Path.Combine(Ui.ProgramFolder, "E_RECORD.TXT")
         Directory.CreateDirectory(copy)
-        Dim exports As Button() = {form.cmdDataTransfer, form.Command1, form.cmdAsciiExport}
 
         Try
-            For Each export As Button In exports
+            For Each export As Button In Exports()
                 Dim messages As List(Of String) = Nothing
                 Ui.Shown(Sub() messages = Ui.Run(Sub() export.PerformClick(), Sub(dialog) Save(dialog)))
 
@@ -196,9 +205,8 @@ Public Class ExportTests
     Public Sub ExportsNeedAConnection()
         Ui.PlugIn()
         Ui.Start(form)
-        Dim exports As Button() = {form.cmdDataTransfer, form.Command1, form.cmdAsciiExport}
 
-        For Each export As Button In exports
+        For Each export As Button In Exports()
             Assert.Equal({21}, Ui.Run(Sub() export.PerformClick()).Select(AddressOf Ui.ErrorNumber))
         Next
     End Sub
