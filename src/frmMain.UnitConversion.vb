@@ -24,7 +24,7 @@ Partial Friend Class frmMain
             dblDist = Input_Val / 1000
             If strDataloaderLanguage = "Japanese" Then
                 ' Index 1 gives four decimals and any other index gives three.
-                If CShort(cboRounding.SelectedIndex) = 1 Then
+                If cboRounding.SelectedIndex = 1 Then
                     dblDist = Math.Round(dblDist, 4)
                     strDist = Format(dblDist, "###0.0000")
                 Else
@@ -41,7 +41,7 @@ Partial Friend Class frmMain
             'INPUT VALUE IS IN FEET (English)
         ElseIf Units = 1 Then
 
-            dblDist = (Input_Val / 1000) * 3.2808399 'meters per mm / difference
+            dblDist = (Input_Val / 1000) * METER_TO_INT_FEET 'meters per mm / difference
 
             dblDist = Math.Round(dblDist, 3)
             strDist = CStr(dblDist)
@@ -49,7 +49,7 @@ Partial Friend Class frmMain
             'INPUT VALUE IS IN FEET (US)
         ElseIf Units = 2 Then
 
-            dblDist = (Input_Val / 1000) * 3.2808333333333333 'meters per mm / difference
+            dblDist = (Input_Val / 1000) * METER_TO_US_FEET 'meters per mm / difference
 
             dblDist = Math.Round(dblDist, 3)
             strDist = CStr(dblDist)
@@ -61,7 +61,7 @@ Partial Friend Class frmMain
             Dim inches As Integer
             Dim lastEighth As Short
 
-            dblDist = (Input_Val / 1000) * 3.2808333333333333 'meters per mm / difference
+            dblDist = (Input_Val / 1000) * METER_TO_US_FEET 'meters per mm / difference
 
             ' Fix truncates toward zero, so a negative distance keeps its sign only in feet, and
             ' Abs keeps the inch and sixteenth parts positive. Under one foot the sign is put in
