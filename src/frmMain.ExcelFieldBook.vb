@@ -352,10 +352,10 @@ Partial Friend Class frmMain
 
                             If CInt(Str0(7)) = 41 Then
                                 Str0(7) = "B"
-                                BSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                BSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                             Else
                                 Str0(7) = "F"
-                                FSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                FSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                             End If
                         ElseIf CInt(Str0(7)) = 51 Or CInt(Str0(7)) = 52 Or CInt(Str0(7)) = 53 Or CInt(Str0(7)) = 54 Or CInt(Str0(7)) = 55 Then 'Double Heights
                             ' Codes 51 to 55 are the five steps of one BFFB station. MeasTypeMem
@@ -376,12 +376,12 @@ Partial Friend Class frmMain
                             ElseIf CInt(Str0(7)) = 53 Then
                                 ' foresight measurement 2
                                 Str0(7) = "F"
-                                ASVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ASVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 3
                             ElseIf CInt(Str0(7)) = 54 Then
                                 ' backsight measurement 2
                                 Str0(7) = "B"
-                                ESVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ESVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 4
                             ElseIf CInt(Str0(7)) = 55 Then
                                 'store the average elevation in the string array with the info to which Elevation average
@@ -443,43 +443,43 @@ Partial Friend Class frmMain
                             End If
                             If CInt(Str0(7)) = 105 Then
                                 Str0(7) = "B"
-                                BSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                BSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 1
                             ElseIf CInt(Str0(7)) = 106 Then
                                 ' foresight measurement 1
                                 Str0(7) = "F"
-                                FSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                FSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 2
                             ElseIf CInt(Str0(7)) = 107 Then
                                 ' foresight measurement 2
                                 Str0(7) = "F"
-                                ASVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ASVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 3
                             ElseIf CInt(Str0(7)) = 108 Then
                                 ' backsight measurement 2
                                 Str0(7) = "B"
-                                ESVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ESVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 4
                             ElseIf CInt(Str0(7)) = 113 Then
                                 'Linelevelling 2nd Order Foreward Direction inverted staff:D-DC-CC
                                 ' foresight measurement 1
                                 Str0(7) = "F"
-                                FSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                FSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 6
                             ElseIf CInt(Str0(7)) = 114 Then
                                 ' backsight measurement 1
                                 Str0(7) = "B"
-                                BSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                BSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 7
                             ElseIf CInt(Str0(7)) = 115 Then
                                 ' backsight measurement 2
                                 Str0(7) = "B"
-                                ESVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ESVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 8
                             ElseIf CInt(Str0(7)) = 116 Then
                                 ' foresight measurement 2
                                 Str0(7) = "F"
-                                ASVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ASVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 9
                             End If
                         ElseIf CInt(Str0(7)) = 109 Or CInt(Str0(7)) = 110 Or CInt(Str0(7)) = 111 Or CInt(Str0(7)) = 112 Or CInt(Str0(7)) = 117 Or CInt(Str0(7)) = 118 Or CInt(Str0(7)) = 119 Or CInt(Str0(7)) = 120 Then 'Linelevelling 2nd Order return direction: F-CC-FC
@@ -490,43 +490,43 @@ Partial Friend Class frmMain
                             End If
                             If CInt(Str0(7)) = 109 Then
                                 Str0(7) = "B"
-                                BSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                BSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 1
                             ElseIf CInt(Str0(7)) = 110 Then
                                 ' foresight measurement 1
                                 Str0(7) = "F"
-                                FSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                FSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 2
                             ElseIf CInt(Str0(7)) = 111 Then
                                 ' foresight measurement 2
                                 Str0(7) = "F"
-                                ASVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ASVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 3
                             ElseIf CInt(Str0(7)) = 112 Then
                                 ' backsight measurement 2
                                 Str0(7) = "B"
-                                ESVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ESVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 4
                             ElseIf CInt(Str0(7)) = 117 Then
                                 'Linelevelling 2nd Order Foreward Direction inverted staff:C-CD-FD
                                 ' foresight measurement 1
                                 Str0(7) = "F"
-                                FSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                FSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 6
                             ElseIf CInt(Str0(7)) = 118 Then
                                 ' backsight measurement 1
                                 Str0(7) = "B"
-                                BSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                BSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 7
                             ElseIf CInt(Str0(7)) = 119 Then
                                 ' backsight measurement 2
                                 Str0(7) = "B"
-                                ESVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ESVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 8
                             ElseIf CInt(Str0(7)) = 120 Then
                                 ' foresight measurement 2
                                 Str0(7) = "F"
-                                ASVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ASVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 9
                             End If
                         ElseIf CInt(Str0(7)) = 121 Or CInt(Str0(7)) = 122 Or CInt(Str0(7)) = 123 Or CInt(Str0(7)) = 124 Then 'Linelevelling 4th Order foreward direction:CCC-C
@@ -540,22 +540,22 @@ Partial Friend Class frmMain
                             End If
                             If CInt(Str0(7)) = 121 Then
                                 Str0(7) = "B"
-                                BSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                BSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 1
                             ElseIf CInt(Str0(7)) = 122 Then
                                 ' foresight measurement 1
                                 Str0(7) = "F"
-                                FSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                FSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 2
                             ElseIf CInt(Str0(7)) = 123 Then
                                 ' foresight measurement 2
                                 Str0(7) = "F"
-                                ASVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ASVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 3
                             ElseIf CInt(Str0(7)) = 124 Then
                                 ' backsight measurement 2
                                 Str0(7) = "B"
-                                ESVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ESVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 4
                             End If
                         ElseIf CInt(Str0(7)) = 125 Or CInt(Str0(7)) = 126 Or CInt(Str0(7)) = 127 Or CInt(Str0(7)) = 128 Then 'Linelevelling 4th Order return direction:F-F-F-B
@@ -566,22 +566,22 @@ Partial Friend Class frmMain
                             End If
                             If CInt(Str0(7)) = 125 Then
                                 Str0(7) = "B"
-                                BSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                BSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 1
                             ElseIf CInt(Str0(7)) = 126 Then
                                 ' foresight measurement 1
                                 Str0(7) = "F"
-                                FSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                FSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 2
                             ElseIf CInt(Str0(7)) = 127 Then
                                 ' foresight measurement 2
                                 Str0(7) = "F"
-                                ASVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ASVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 3
                             ElseIf CInt(Str0(7)) = 128 Then
                                 ' backsight measurement 2
                                 Str0(7) = "B"
-                                ESVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ESVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 4
                             End If
                         ElseIf CInt(Str0(7)) = 129 Or CInt(Str0(7)) = 130 Or CInt(Str0(7)) = 131 Or CInt(Str0(7)) = 132 Then 'Single Journey 1st Staff:C-F-FF
@@ -592,22 +592,22 @@ Partial Friend Class frmMain
                             End If
                             If CInt(Str0(7)) = 129 Then
                                 Str0(7) = "B"
-                                BSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                BSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 1
                             ElseIf CInt(Str0(7)) = 130 Then
                                 ' foresight measurement 1
                                 Str0(7) = "F"
-                                FSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                FSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 2
                             ElseIf CInt(Str0(7)) = 131 Then
                                 ' foresight measurement 2
                                 Str0(7) = "F"
-                                ASVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ASVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 3
                             ElseIf CInt(Str0(7)) = 132 Then
                                 ' backsight measurement 2
                                 Str0(7) = "B"
-                                ESVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ESVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 4
                             End If
                         ElseIf CInt(Str0(7)) = 133 Or CInt(Str0(7)) = 134 Or CInt(Str0(7)) = 135 Or CInt(Str0(7)) = 136 Then 'Single Journey 2nd Staff:D-D-DB
@@ -618,22 +618,22 @@ Partial Friend Class frmMain
                             End If
                             If CInt(Str0(7)) = 133 Then
                                 Str0(7) = "B"
-                                BSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                BSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 1
                             ElseIf CInt(Str0(7)) = 134 Then
                                 ' foresight measurement 1
                                 Str0(7) = "F"
-                                FSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                FSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 2
                             ElseIf CInt(Str0(7)) = 135 Then
                                 ' foresight measurement 2
                                 Str0(7) = "F"
-                                ASVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ASVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 3
                             ElseIf CInt(Str0(7)) = 136 Then
                                 ' backsight measurement 2
                                 Str0(7) = "B"
-                                ESVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ESVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 4
                             End If
                         ElseIf CInt(Str0(7)) = 137 Or CInt(Str0(7)) = 138 Or CInt(Str0(7)) = 139 Or CInt(Str0(7)) = 140 Then ' 4th Order N: CCCC
@@ -647,22 +647,22 @@ Partial Friend Class frmMain
                             ' order the BBFF branch expects when it steps back two rows at step 3.
                             If CInt(Str0(7)) = 137 Then
                                 Str0(7) = "B"
-                                BSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                BSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 1
                             ElseIf CInt(Str0(7)) = 138 Then
                                 ' backsight measurement 2
                                 Str0(7) = "B"
-                                ESVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ESVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 2
                             ElseIf CInt(Str0(7)) = 139 Then
                                 ' foresight measurement 1
                                 Str0(7) = "F"
-                                FSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                FSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 3
                             ElseIf CInt(Str0(7)) = 140 Then
                                 ' foresight measurement 2
                                 Str0(7) = "F"
-                                ASVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ASVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                                 MeasTypeMem = 4
                             End If
                         ElseIf CInt(Str0(7)) = 61 Or CInt(Str0(7)) = 62 Or CInt(Str0(7)) = 63 Then 'setup variables for backsight intermediate foresight measurement
@@ -675,13 +675,13 @@ Partial Friend Class frmMain
                             ' differenced against.
                             If CInt(Str0(7)) = 61 Then
                                 Str0(7) = "B"
-                                BSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                BSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                             ElseIf CInt(Str0(7)) = 62 Then
                                 Str0(7) = "F"
-                                FSVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                FSVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                             ElseIf CInt(Str0(7)) = 63 Then
                                 Str0(7) = "I"
-                                ISVal = CDbl(Double.Parse(Str0(3), NumberStyles.Any, newCulture))
+                                ISVal = Double.Parse(Str0(3), NumberStyles.Any, newCulture)
                             End If
                         ElseIf CInt(Str0(7)) = 101 Or CInt(Str0(7)) = 102 Or CInt(Str0(7)) = 103 Then
                             'setup cut fill variables
