@@ -53,7 +53,6 @@ Partial Friend Class frmMain
         Dim sngFileNum As Short
         Dim edlgFilter As String
         Dim strBoxText As Object
-        Dim ckDummy As Short
         Dim userCancel As Short
         Dim currentDirectory As String
 
@@ -911,8 +910,7 @@ Partial Friend Class frmMain
                                     ' decimals and any other index gives 3.
                                     If UnitVal = 0 Then 'm
                                         If strDataloaderLanguage = "Japanese" Then
-                                            ckDummy = cboRounding.SelectedIndex
-                                            Select Case ckDummy
+                                            Select Case cboRounding.SelectedIndex
                                                 Case 1
                                                     Value = Math.Round(numValue(j), 4)
                                                     linedata(j) = Format(Value, "####0.0000") '0.1 mm
@@ -940,8 +938,7 @@ Partial Friend Class frmMain
                                     ' in decimal feet; code 3 keeps UnitConversion's text.
                                     If UnitVal = 0 Then 'm
                                         If strDataloaderLanguage = "Japanese" Then
-                                            ckDummy = cboRounding.SelectedIndex
-                                            Select Case ckDummy
+                                            Select Case cboRounding.SelectedIndex
                                                 Case 1
                                                     Value = Math.Round(numValue(j), 3)
                                                     linedata(j) = Format(Value, "####0.000") '1 mm
