@@ -120,7 +120,7 @@ Partial Friend Class frmMain
         ' Entries 23 and 24 are not used on this form.
         fraDataExport.Text = TranslationData.tLanguageTranslation(intSelectedLanguageIndex).tTranslation(22).strTranslation
         cmdDataTransfer.Text = TranslationData.tLanguageTranslation(intSelectedLanguageIndex).tTranslation(25).strTranslation
-        Command1.Text = TranslationData.tLanguageTranslation(intSelectedLanguageIndex).tTranslation(26).strTranslation
+        cmdFieldBook.Text = TranslationData.tLanguageTranslation(intSelectedLanguageIndex).tTranslation(26).strTranslation
         cmdAsciiExport.Text = TranslationData.tLanguageTranslation(intSelectedLanguageIndex).tTranslation(27).strTranslation
         ' Entry 46 is used twice, here and again for strLanguageText(18).
         lblExcelHdr2.Text = TranslationData.tLanguageTranslation(intSelectedLanguageIndex).tTranslation(46).strTranslation

@@ -33,7 +33,7 @@ Partial Class frmMain
         Me.lblAverage = New System.Windows.Forms.Label()
         Me.fraDataExport = New System.Windows.Forms.GroupBox()
         Me.cmdAsciiExport = New System.Windows.Forms.Button()
-        Me.Command1 = New System.Windows.Forms.Button()
+        Me.cmdFieldBook = New System.Windows.Forms.Button()
         Me.rtbDataExport = New System.Windows.Forms.RichTextBox()
         Me.cmdDataTransfer = New System.Windows.Forms.Button()
         Me.lblExcelHdr2 = New System.Windows.Forms.Label()
@@ -368,7 +368,7 @@ Partial Class frmMain
         '
         Me.fraDataExport.BackColor = System.Drawing.SystemColors.Control
         Me.fraDataExport.Controls.Add(Me.cmdAsciiExport)
-        Me.fraDataExport.Controls.Add(Me.Command1)
+        Me.fraDataExport.Controls.Add(Me.cmdFieldBook)
         Me.fraDataExport.Controls.Add(Me.rtbDataExport)
         Me.fraDataExport.Controls.Add(Me.cmdDataTransfer)
         Me.fraDataExport.Controls.Add(Me.lblExcelHdr2)
@@ -400,23 +400,23 @@ Partial Class frmMain
         Me.cmdAsciiExport.UseCompatibleTextRendering = True
         Me.cmdAsciiExport.UseVisualStyleBackColor = False
         '
-        'Command1
+        'cmdFieldBook
         '
-        Me.Command1.BackColor = System.Drawing.SystemColors.Control
-        Me.Command1.Cursor = System.Windows.Forms.Cursors.Default
-        Me.Command1.FlatAppearance.BorderColor = System.Drawing.Color.Red
-        Me.Command1.FlatAppearance.MouseDownBackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer))
-        Me.Command1.FlatStyle = System.Windows.Forms.FlatStyle.Popup
-        Me.Command1.Font = New System.Drawing.Font("Arial", 8!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Command1.ForeColor = System.Drawing.SystemColors.ControlText
-        Me.Command1.Location = New System.Drawing.Point(348, 133)
-        Me.Command1.Name = "Command1"
-        Me.Command1.RightToLeft = System.Windows.Forms.RightToLeft.No
-        Me.Command1.Size = New System.Drawing.Size(133, 21)
-        Me.Command1.TabIndex = 52
-        Me.Command1.Text = "EXCEL™ Field - Book"
-        Me.Command1.UseCompatibleTextRendering = True
-        Me.Command1.UseVisualStyleBackColor = False
+        Me.cmdFieldBook.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdFieldBook.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdFieldBook.FlatAppearance.BorderColor = System.Drawing.Color.Red
+        Me.cmdFieldBook.FlatAppearance.MouseDownBackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer))
+        Me.cmdFieldBook.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.cmdFieldBook.Font = New System.Drawing.Font("Arial", 8!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdFieldBook.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdFieldBook.Location = New System.Drawing.Point(348, 133)
+        Me.cmdFieldBook.Name = "cmdFieldBook"
+        Me.cmdFieldBook.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdFieldBook.Size = New System.Drawing.Size(133, 21)
+        Me.cmdFieldBook.TabIndex = 52
+        Me.cmdFieldBook.Text = "EXCEL™ Field - Book"
+        Me.cmdFieldBook.UseCompatibleTextRendering = True
+        Me.cmdFieldBook.UseVisualStyleBackColor = False
         '
         'rtbDataExport
         '

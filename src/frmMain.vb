@@ -29,7 +29,7 @@ Partial Friend Class frmMain
 	Public WithEvents lblAverage As System.Windows.Forms.Label
 	Public WithEvents fraCockpit As System.Windows.Forms.GroupBox
 	Public WithEvents cmdAsciiExport As System.Windows.Forms.Button
-	Public WithEvents Command1 As System.Windows.Forms.Button
+	Public WithEvents cmdFieldBook As System.Windows.Forms.Button
 	Public WithEvents rtbDataExport As System.Windows.Forms.RichTextBox
 	Public WithEvents cmdDataTransfer As System.Windows.Forms.Button
 	Public WithEvents lblExcelHdr2 As System.Windows.Forms.Label

@@ -25,7 +25,7 @@ Public Class ExportTests
     ''' The buttons of the three exports.
     ''' </summary>
     Private Function Exports() As Button()
-        Return {form.cmdDataTransfer, form.Command1, form.cmdAsciiExport}
+        Return {form.cmdDataTransfer, form.cmdFieldBook, form.cmdAsciiExport}
     End Function
 
     Private Function Connected(unit As Integer) As String
@@ -73,7 +73,7 @@ Public Class ExportTests
         File.AppendAllText(Path.Combine(Connected(2), "E_RECORD.TXT"), HtDistWithoutReferNo)
         Dim messages As List(Of String) = Nothing
 
-        Dim shown As String() = Lines(Ui.Shown(Sub() messages = Ui.Run(Sub() form.Command1.PerformClick())))
+        Dim shown As String() = Lines(Ui.Shown(Sub() messages = Ui.Run(Sub() form.cmdFieldBook.PerformClick())))
 
         Assert.Empty(messages)
         Assert.StartsWith("Sprinter: Excel Field Book Report, ", shown(0))
