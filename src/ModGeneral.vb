@@ -128,9 +128,9 @@ Module ModGeneral
     ''' an OK button. A code with no Case shows nothing and returns 0. Only codes 28, 30 and 39 to
     ''' 42 use msg.
     ''' </summary>
-    Public Function Errorhandler(ByRef Error_Renamed As Short, ByRef msg As String) As Short
+    Public Function Errorhandler(ByRef Error_nr As Short, ByRef msg As String) As Short
 
-        Select Case Error_Renamed
+        Select Case Error_nr
             Case 0
                 Errorhandler = MsgBox("New Log File created", MsgBoxStyle.Exclamation, "Data Loader: ")
             Case 1

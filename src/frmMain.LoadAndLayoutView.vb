@@ -265,7 +265,7 @@ ErrorHandler:
     End Sub
 #End Region
 #Region "Form Terminate"
-    Private Sub Form_Terminate_Renamed()
+    Private Sub Form_Terminate()
         'code to close form
 
         On Error Resume Next            'ignore errors.

@@ -113,7 +113,7 @@ Partial Friend Class frmMain
 			' Runs the terminate routine at most once, even if Dispose(True) is called more than
 			' once. The flag is set only after the call returns.
 			If Not isTerminated Then
-				Form_Terminate_Renamed()
+				Form_Terminate()
 				isTerminated = True
 			End If
 			' components stays Nothing when no designer component needed the container, so it is
