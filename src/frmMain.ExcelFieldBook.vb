@@ -10,7 +10,7 @@ Partial Friend Class frmMain
 	''' characters is one tab-separated record. Records are grouped into sections by DETail_Type,
 	''' and each branch lays out its readings by its own row rules.
 	''' </summary>
-	Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdFieldBook.Click
+	Private Sub cmdFieldBook_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdFieldBook.Click
         ' Checked before the culture is switched, so leaving here needs no restore.
         If USBConnect = 0 Then
             Errorhandler(21, "") 'export failed, no connection
